@@ -717,6 +717,7 @@ Partial Module FlowTh3DCom
         cpuUsage.CounterName = "Available KBytes"
         Dim u As Single
         u = cpuUsage.NextValue
+        If u = 0 Then u = My.Computer.Info.AvailablePhysicalMemory / 1024
         Return u
     End Function
     ''' <summary>
