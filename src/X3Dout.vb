@@ -52,7 +52,6 @@ Public Class X3Dout
         objWriter.WriteLine("<X3D profile=""Interchange"" version=""3.3"">")
         objWriter.WriteLine("<Scene>")
         objWriter.WriteLine("<Shape>")
-        objWriter.WriteLine("<Appearance><Material diffuseColor=""0.8 0.8 0.8""/></Appearance>")
         objWriter.WriteLine("<IndexedFaceSet solid=""false"" coordIndex=""" & ci.ToString().TrimEnd() & """>")
         objWriter.WriteLine("<Coordinate point=""" & String.Join(", ", pt) & """/>")
         objWriter.WriteLine("</IndexedFaceSet>")
