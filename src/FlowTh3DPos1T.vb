@@ -113,6 +113,7 @@ tem3:   Ascii = r1.ReadLine
             End If
         End If
 
+        Elem3DPrep()
         If KindPost = 2 Then     '流動及び温度
             If CheckBox2.Checked = True Then
                 KcontourPoint = 1

@@ -135,6 +135,7 @@ Public Class FlowTh3DPos2
         End If
 
         '等高線図の表示     
+        Elem3DPrep()
         Dim ff2 As New FlowTh3DPos3
         ff2.Show()
 

@@ -7,7 +7,7 @@ Public Class FlowTh3DPos6
     Inherits System.Windows.Forms.Form
 
     Dim PicImage As Bitmap
-    Dim LabBuf, LabBuf2 As String
+    Protected LabBuf, LabBuf2 As String
     Dim InitFlag, Kbackward, KeyShift, KindRot, KmouseDrag, KparamChange, KwallDisp, LineWidth, Nstore As Integer
     Dim Carrow, DispFactor, DispmagStd, DispRatio As Single
     Dim DrawRatio, Xm0, Ym0, Xm1, Ym1, Xmb, Ymb, Xmove, Ymove As Single
@@ -22,7 +22,7 @@ Public Class FlowTh3DPos6
     ''' Reads each node's three velocity components into Tfp. With Mstat 0 the single result set is
     ''' read; otherwise it reads the block whose time mesh number equals kset.
     ''' </summary>
-    Private Sub CfileInput1U(ByVal kset As Integer, ByVal fxx As String)
+    Protected Overridable Sub CfileInput1U(ByVal kset As Integer, ByVal fxx As String)
         Dim kd, kp, k1, k3 As Integer
         Dim fin As StreamReader
         fin = New StreamReader(fxx)
@@ -115,7 +115,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
     ''' <summary>
     ''' Draws an arrow from each of the current face's eight nodes to its tip point.
     ''' </summary>
-    Private Sub DispDraw(ByVal gr As Graphics)
+    Protected Overridable Sub DispDraw(ByVal gr As Graphics)
         Dim ks, k1, k As Integer
         Dim L As Single
         Dim ThetaA As Single
@@ -215,7 +215,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         End If
 
     End Sub 'DispScale
-    Private Sub DrawAreaSet()
+    Protected Overridable Sub DrawAreaSet()
         ' Leaves a 40 px margin on every side of the picture.
         Xlower = 40 : Xupper = PictureBox1.Width - 40
         Ylower = 40 : Yupper = PictureBox1.Height - 40
@@ -438,7 +438,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
             Next k
         Next kp
     End Sub
-    Private Sub MousePointDisp(ByRef gr As Graphics)
+    Protected Overridable Sub MousePointDisp(ByRef gr As Graphics)
         Dim buf As String
         Dim k, l, nlen, nelen, k3, mp As Integer
         Dim dxx, dyy, vel, xmc, ymc, xc, yc As Single
@@ -515,7 +515,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
     ''' Unlike InitDrawExe, this keeps the current zoom and pan and paints the scaled copy straight
     ''' onto the control.
     ''' </summary>
-    Private Sub ReDrawExe()
+    Protected Sub ReDrawExe()
         PictureBox1.Image = PicImage
         Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
         gr.Clear(Color.White)
@@ -535,7 +535,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
     ''' Each face is drawn in KEorder and KSorder order: white fill, then velocity arrows, then
     ''' edges. A fill covers what earlier faces drew, so the sort order decides what stays visible.
     ''' </summary>
-    Private Sub SurfaceDraw2(ByRef gr As Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
+    Protected Overridable Sub SurfaceDraw2(ByRef gr As Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
         Const klineA As Integer = 8
         Const klineB As Integer = 4
         Dim ke, ks, ksi, kp, kp1, kp2, kp3, k, kln, kp2chk As Integer
@@ -1167,7 +1167,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         ' Nine history slots, 0 to 8.
         ReDim KdrawStore(8, Nelem)
         Nstore = 0
-        DrawElemSet(KE1, KE2)
+        If KindPost < 2 Then DrawElemSet(KE1, KE2) ' the isotherms (KindPost 2, 3) keep the walls
         KmouseDrag = 0
         InitFlag = 0 : KparamChange = 1 : KindRot = 0 : ZRotate = 30 : DispmagStd = 0
         KmousePoint = 0
