@@ -72,9 +72,12 @@ Public Class FlowTh3DPos3
         LabBuf = If(KindPost = 1, "流れの等高線図    ", "等温線図    ") + VarName() + " 表示範囲" + Str(VdispMin) + " ～" + Str(VdispMax)
         Label1.Text = Title + Cr + LabBuf + Space(7) + LabBuf2
 
+        Dim br As New SolidBrush(Color.White)
         For k = 1 To NDisp
-            gr.FillRectangle(New SolidBrush(ContourColor(k)), xb, 40 + hb * (NDisp - k) / NDisp, 20, hb / NDisp + 1)
+            br.Color = ContourColor(k)
+            gr.FillRectangle(br, xb, 40 + hb * (NDisp - k) / NDisp, 20, hb / NDisp + 1)
         Next k
+        br.Dispose()
         gr.DrawRectangle(Pens.Black, xb, 40, 20, hb)
         nl = If(NDisp > 20, 10, NDisp)
         For k = 0 To nl
