@@ -1090,7 +1090,6 @@ Public Class FL3DDraw
         ' The image is always printed at 600×450 and scaled from whatever size the box currently
         ' has.
         gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
-        gr.Dispose()
     End Sub
     Private Sub RadioButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.Click
         KwallDisp = 0
