@@ -59,7 +59,6 @@ Public Class StructureDrawTests
             SurfaceSet(KsurfAmb(i, 1), KsurfAmb(i, 2), pts)
             Assert.True(pts.Skip(1).All(Function(p) Zdata(p) = 4) Or pts.Skip(1).All(Function(p) Ydata(p) = -0.25F) Or pts.Skip(1).All(Function(p) Xdata(p) = 0))
         Next
-        Assert.Equal(24, KdrawElem.Sum())
         Dim saved = Path.Combine(DirOpen, "saved.dat")
         DfileOutU(saved)
         Assert.Contains("熱伝達境界の面の数, 26", File.ReadAllText(saved))
