@@ -761,9 +761,9 @@ Partial Public Class FlowTh3DCal4
 		zc = 0.0#
 		FluctCheckT(Tx, zc)
 
-		' There is no pass gate here: every node is damped whenever zc exceeds Stempold, which
-		' starts at 0 on a new form.
-		If zc > Stempold Then
+		' The time loop sets Stempold to 0 before each step's single solve, so that solve keeps its
+		' whole change; damping would need an earlier change within the same step.
+		If Stempold > 0 And zc > Stempold Then
 			For ni = 1 To Npoint
 				x = Tf(ni)
 				Told1 = Told(ni)

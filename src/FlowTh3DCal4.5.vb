@@ -633,7 +633,7 @@ Partial Public Class FlowTh3DCal4
 			SwK.WriteLine(strcc)
 
 			'     ******* Max. and Min. Temp. *****
-			If IK = 1 Then
+			If IK = 1 And itime = 0 Then
 				KTempRange(1) = 1
 				KTempRange(2) = 1
 				TempRange(1) = Ts2

@@ -547,7 +547,7 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	''' <summary>
-	''' No band clipping is applied, so Tf is read up to index k2+mh-1.
+	''' The band is clipped at the end of Tf only; the band entries past the last unknown are 0.
 	''' </summary>
 	Private Sub Solver2SD(ByVal mh As Integer, ByVal k1 As Integer, ByVal k2 As Integer)
 		Dim ss As Double
@@ -569,7 +569,7 @@ Partial Public Class FlowTh3DCal4
 
 		For mx = k2 To k1 Step -1
 			ss = 0
-			For kk = 2 To mh
+			For kk = 2 To Math.Min(mh, UBound(Tf) - mx + 1)
 				m = kk + mx - 1
 				n = mh + kk - 1
 				ss = ss + Tk(mx - k1 + 1, n) * Tf(m)
@@ -666,8 +666,8 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	''' <summary>
-	''' This is Store restricted to one block of rows. Here ForceB is added only when KBodyForce
-	''' &gt; 0, regardless of Mstat.
+	''' This is Store restricted to one block of rows: Tk takes the local row n - nbase, Tf the global
+	''' row, as the partitioned solvers read it.
 	''' </summary>
 	Private Sub StoreD(ByVal mh As Integer, ByVal nbase As Integer, ByVal i1 As Integer, ByVal i2 As Integer)
 		Dim m As Integer, n As Integer, i As Integer, j As Integer
@@ -693,14 +693,14 @@ Partial Public Class FlowTh3DCal4
 			End If
 		Next m
 
-		If KBodyForce > 0 Then
+		If KBodyForce > 0 Or Mstat > 0 Then
 			For m = 1 To na
 				i = 4 * m - 3
 				For n = 1 To 4
 					k = i + n - 1
 					n1 = NPrefer(k)
 					If int1 <= n1 And n1 <= int2 Then
-						Tf(n1 - nbase) = Tf(n1 - nbase) + ForceB(m, n)
+						Tf(n1) = Tf(n1) + ForceB(m, n)
 					End If
 				Next n
 			Next m

@@ -282,7 +282,7 @@ Partial Public Class FlowTh3DCal4
         Dim ncb, nce, ncb1, ncb2, ncb3, nelmx As Integer
         Dim id1, ibe, [is], ik1, ik2 As Integer
         Dim rhoCt, cte, crhv, rhv As Double
-        Dim sts, DTout, ansvt As Double, m, n As Integer
+        Dim sts, DTout, ansvt, DTrate As Double, m, n As Integer
         Dim i1, linz, ip, iq, ir, imtrl, mytyp As Integer
         Dim wei, det, eh As Double
         Dim np, mptr As Integer
@@ -372,7 +372,7 @@ Partial Public Class FlowTh3DCal4
                             Ek(i1, j) = 0.0#
                         Next j
                     Next i1
-                    CalcPrep(mytyp, icelm)
+                    CalcPrepT(mytyp, icelm)
                     ' Test if corresponding element exists for a three-diag. matrix
                     ip = 0
                     iz = nelmx + jb - mbht + 1
@@ -411,13 +411,16 @@ Partial Public Class FlowTh3DCal4
                                         End If
                                         sts = rhv * eh
                                         For m = 1 To 20
+                                            np = NPrefT(m)
                                             For n = 1 To 20
                                                 DTout = Dx(m) * Dx(n) + Dy(m) * Dy(n) + Dz(m) * Dz(n)
                                                 ansvt = UG(linz) * Dx(n) + VG(linz) * Dy(n) + WG(linz) * Dz(n)
                                                 shdx = Shape(m) * ansvt
-                                                Ek(m, n) = Ek(m, n) + (cte * DTout + rhoCt * shdx) * wei
+                                                ' As TempAnalysisT: M/Dtime plus half of conduction and convection.
+                                                DTrate = rhoCt * Shape(m) * Shape(n) * wei / Dtime
+                                                Ek(m, n) = Ek(m, n) + DTrate + 0.5 * (cte * DTout + rhoCt * shdx) * wei
+                                                If np >= ncb1 And np <= ncb2 Then Tf(np) = Tf(np) + (DTrate - 0.5 * (cte * DTout + rhoCt * shdx) * wei) * TEb(n)
                                             Next n
-                                            np = NPrefT(m)
                                             If np >= ncb1 And np <= ncb2 Then
                                                 Tf(np) = Tf(np) + Shape(m) * sts * wei
                                             End If
@@ -425,9 +428,12 @@ Partial Public Class FlowTh3DCal4
                                     Else
                                         ' Laminar
                                         For m = 1 To 20
+                                            np = NPrefT(m)
                                             For n = 1 To 20
                                                 DTout = Dx(m) * Dx(n) + Dy(m) * Dy(n) + Dz(m) * Dz(n)
-                                                Ek(m, n) = Ek(m, n) + cte * DTout * wei
+                                                DTrate = rhoCt * Shape(m) * Shape(n) * wei / Dtime
+                                                Ek(m, n) = Ek(m, n) + DTrate + 0.5 * cte * DTout * wei
+                                                If np >= ncb1 And np <= ncb2 Then Tf(np) = Tf(np) + (DTrate - 0.5 * cte * DTout * wei) * TEb(n)
                                             Next n
                                         Next m
                                     End If

@@ -318,7 +318,7 @@ Partial Public Class FlowTh3DCal4
 
                 For nmm = 1 To 9
 
-                    PDE(i, nmm) = PDVel(nm, nmm)
+                    PDE(i, nmm) = PDVel(n, nmm)
 
                 Next
             End If
