@@ -38,7 +38,7 @@ Public Class FL3DCalc
         ' Per-node initial temperatures (InitDataT > 0) replace the material ones.
         GroupBox4.Visible = (InitDataT = 0)
         For m = 1 To Nmat
-            DataGridView1.Rows.Add(Str(m), If(TempiF IsNot Nothing AndAlso UBound(TempiF) >= m, Str(TempiF(m)), "20"))
+            DataGridView1.Rows.Add(CStr(m), If(TempiF IsNot Nothing AndAlso UBound(TempiF) >= m, LTrim(Str(TempiF(m))), "20"))
         Next m
     End Sub
 
