@@ -689,7 +689,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
 
     End Sub
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        InitFlag = 2 : ZRotate = 0
+        If InitFlag > 0 Then InitFlag = 2 : ZRotate = 0
         Nstore = Nstore + 1
         KmouseDrag = 0
         InitDrawExe()
