@@ -496,8 +496,9 @@ Public Class FlowTh3DDat2
                 'EDatStore
                 For ii = 1 To FlowTh3DCom.Nelem
                     jj = ii - 1
+                    FlowTh3DCom.NumMat(ii) = Val(DataBuf(1, jj))
                     For jja = 1 To jcolmax
-                        FlowTh3DCom.NNelem(ii, jja) = Val(DataBuf(jja, jj))
+                        FlowTh3DCom.NNelem(ii, jja) = Val(DataBuf(jja + 1, jj))
                     Next jja
                 Next ii
                 Call EDatDisp()
@@ -907,46 +908,46 @@ Public Class FlowTh3DDat2
                 ' imax is the last zero-based row and jmax the last data column for this stage.
                 ' Column 0 only holds the row number and is never written.
                 imax = FlowTh3DCom.Nelem - 1
-                jmax = 20
+                jmax = 21
             Case 1
                 Call PDatStore()
                 imax = FlowTh3DCom.Npoint - 1
                 jmax = 3
             Case 2
+                Call BDatStore()
                 imax = FlowTh3DCom.NboundP - 1
                 ' The last column is 2*Ndim + 1: the node column plus a flag and a value per
                 ' degree of freedom. Example: Ndim 4 gives column 9.
                 jmax = 2 * FlowTh3DCom.Ndim + 1
-                Call BDatStore()
             Case 3
+                Call BSDatStore()
                 imax = FlowTh3DCom.NboundS - 1
                 ' One column further for the face number. Example: Ndim 4 gives column 10.
                 jmax = 2 * FlowTh3DCom.Ndim + 2
-                Call BSDatStore()
             Case 4
+                Call TDatStore()
                 imax = FlowTh3DCom.NBtempP - 1
                 jmax = 2
-                Call TDatStore()
             Case 5
+                Call TSDatStore()
                 imax = FlowTh3DCom.NBtempS - 1
                 jmax = 3
-                Call TSDatStore()
             Case 6
+                Call FluxDatStore()
                 imax = FlowTh3DCom.Nflux - 1
                 jmax = 3
-                Call FluxDatStore()
             Case 7
+                Call AmbDatStore()
                 imax = FlowTh3DCom.Namb - 1
                 jmax = 4
-                Call AmbDatStore()
             Case 8
+                Call RDatStore()
                 imax = FlowTh3DCom.Nrad - 1
                 jmax = 4
-                Call RDatStore()
             Case 9
+                Call QDatStore()
                 imax = FlowTh3DCom.Nqint - 1
                 jmax = 2
-                Call QDatStore()
             Case 11
                 imax = FlowTh3DCom.Npoint - 1
                 jmax = 4
@@ -977,8 +978,10 @@ Public Class FlowTh3DDat2
                     For j = 0 To strCell.Length - 1
                         jcol = icol + j
                         ' Cells that land left of column 1 or right of jmax are ignored.
-                        If jcol <= jmax And jcol > 0 Then
-                            FlowTh3DCom.NNelem(ii, jcol) = Val(strCell(j))
+                        If jcol = 1 Then
+                            FlowTh3DCom.NumMat(ii) = Val(strCell(j))
+                        ElseIf jcol <= jmax And jcol > 0 Then
+                            FlowTh3DCom.NNelem(ii, jcol - 1) = Val(strCell(j))
                         End If
                     Next j
                 Next i
@@ -1908,6 +1911,7 @@ Public Class FlowTh3DDat2
         Dim delimiter As String = vbCrLf
         'データストア
         If FlowTh3DCom.KStage = 1 Then
+            Call PDatStore()
             ste = "座標値に一括掛算する定数値を入力してください。"
             Try
                 std = InputBox(ste, "一括定数掛算", "")

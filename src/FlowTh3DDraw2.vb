@@ -1557,7 +1557,6 @@ Public Class FlowTh3DDraw2
                 If KmouseElem = Kelemq(k) Then
                     kNdata = kNdata + 1
                     KDset(kNdata) = k
-                    Exit For
                 End If
             Next k
         End If

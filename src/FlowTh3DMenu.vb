@@ -68,6 +68,7 @@ Public Class FlowTh3DMenu
         DirOpen = Application.StartupPath
         Cr = ControlChars.CrLf
         Ndim = 4
+        Ngaus = 3
         ' Every option defaults to 1 before OptFileIn runs, so an option it does not change stays
         ' on.
         For i = 1 To 3
