@@ -1,13 +1,3 @@
-Imports System.Reflection
-
-''' <summary>A Fact that needs FlowTh3DMenu.vb, which the build leaves out until all its forms exist.</summary>
-Public Class MenuFactAttribute
-    Inherits FactAttribute
-    Public Sub New()
-        If GetType(FlowTh3DMenu).GetMethod("FlowTh3DMenu_Load", BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing Then Skip = "FlowTh3DMenu.vb is not built yet"
-    End Sub
-End Class
-
 ''' <summary>データ入力・修正, データチェック, 解析結果を初期値に設定, オプション and 終了 as the menu runs them.</summary>
 <Collection("program")>
 Public Class DataInputTests
@@ -224,7 +214,7 @@ Public Class DataInputTests
         Assert.Equal({5.0F, 6.0F, 70.0F}, Qint.Skip(1))
     End Sub
 
-    <MenuFact>
+    <Fact>
     Public Sub MenuStartGivesAHandModelThreeGaussPoints()
         Ngaus = 0
         Dim menu As New FlowTh3DMenu
@@ -233,7 +223,7 @@ Public Class DataInputTests
         menu.Close()
     End Sub
 
-    <MenuFact>
+    <Fact>
     Public Sub OptionsAreKeptForTheNextStart()
         Dim menu As New FlowTh3DMenu
         menu.Show()
@@ -250,7 +240,7 @@ Public Class DataInputTests
         again.Close()
     End Sub
 
-    <MenuFact>
+    <Fact>
     Public Sub EndAsksFirstWhenTheDataIsChanged()
         Dim menu As New FlowTh3DMenu
         menu.Show()
