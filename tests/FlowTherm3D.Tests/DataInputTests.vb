@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 ''' <summary>データ入力・修正, データチェック, 解析結果を初期値に設定, オプション and 終了 as the menu runs them.</summary>
 <Collection("program")>
 Public Class DataInputTests
