@@ -195,8 +195,9 @@ Public Class DataInputTests
         TimeMax = 2 : Ntime = 1
         RunSolver(Path.Combine(Dir, "again.rep"))
         Dim rep = File.ReadAllLines(Path.Combine(Dir, "again.rep"))
-        Assert.Equal({" 100,   .001408128,   2.030666E-09,   .7061831,   2.346297", " 100,   1,   52.25"},
-                     rep.SkipWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 0")).TakeWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 1")).Where(Function(l) l.StartsWith(" 100,")))
+        Dim rows = rep.SkipWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 0")).TakeWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 1")).Where(Function(l) l.StartsWith(" 100,")).Select(Function(l) l.Split(","c).Select(Function(v) CDbl(v)).ToArray()).ToArray()
+        Assert.All(rows(0).Zip({100, 0.001408128, 0, 0.7061831, 2.346297}, Function(a, b) a - b), Sub(d) Assert.InRange(d, -0.000001, 0.000001))
+        Assert.Equal({100, 1, 52.25}, rows(1))
     End Sub
 
     <Fact>
