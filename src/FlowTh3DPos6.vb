@@ -1088,7 +1088,6 @@ TagD:           bufd = fin.ReadLine.Split(",")
 
         ' The image is printed at 600 x 450 whatever the bitmap size.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
-        gr.Dispose()
     End Sub
     Private Sub FlowTh3DPos6_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         ' This runs on every activation, including return from the plane-cut form. A set
