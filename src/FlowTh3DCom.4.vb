@@ -701,7 +701,7 @@ Partial Module FlowTh3DCom
 	''' </summary>
 	Public Sub FileName(ByVal fxx As String, ByRef fxb As String)
 		Dim j As Integer
-		j = InStr(fxx, ".")
+		j = InStr(Math.Max(InStrRev(fxx, "\"), InStrRev(fxx, "/")) + 1, fxx, ".")
 		If j > 0 Then
 			fxb = Left(fxx, j - 1)
 		Else

@@ -1884,7 +1884,7 @@ Public Class FlowTh3DDraw2
         End If
 
         Dim dr1 As DataRow = Dtable.NewRow()
-        kset = NboundP + 1
+        kset = NBtempP + 1
         dr1(0) = Str(kset)  ' 適用拘束要素番号
         dr1(1) = Str(0)     ' 要素番号
         dr1(2) = Str(0)   ' 温度
@@ -2129,7 +2129,7 @@ Public Class FlowTh3DDraw2
             Next
         End If
         Dim dr1 As DataRow = Dtable.NewRow()
-        kset = NboundS + 1
+        kset = NBtempS + 1
         dr1(0) = Str(kset)
         dr1(1) = Str(0)       ' 要素番号
         dr1(2) = Str(0)

@@ -29,6 +29,10 @@ Public Class X3Dout
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If TextBox1.Text = "" Then
+            MsgBox("ファイル名を入力してください！", MsgBoxStyle.OkOnly, "入力エラー")
+            Return
+        End If
         Dim inv = Globalization.CultureInfo.InvariantCulture
         Call Elem3DPrep()
         Call OutSideCheck()

@@ -51,6 +51,11 @@ Public Class ModelToolsTests
         Dim f As New X3Dout
         f.Show()
         Assert.Equal(Path.ChangeExtension(fm, ".x3d"), f.TextBox1.Text)
+        f.TextBox1.Text = ""
+        Dialogs.Expect()
+        f.Button1.PerformClick()
+        Assert.Equal({"入力エラー|ファイル名を入力してください！"}, Dialogs.Seen.ToArray())
+        f.TextBox1.Text = Path.ChangeExtension(fm, ".x3d")
         Dialogs.Expect()
         f.Button1.PerformClick()
         Assert.Equal({"ファイル保存完了|データをファイルへ保存しました。"}, Dialogs.Seen.ToArray())
