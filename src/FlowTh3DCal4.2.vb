@@ -400,7 +400,7 @@ Partial Public Class FlowTh3DCal4
                 ' For mh = 3 and i = 1, the first two band slots (k = -1, 0) are skipped.
                 k = i + j - mh
                 If k > 0 And k <= kmax Then
-                    d1 = Str(Tk(i, j))
+                    d1 = Tk(i, j)
                     If d1 <> 0 Then
                         If n = 0 Then
                             buff = Str(k) & ",  " & Str(d1)
@@ -616,8 +616,10 @@ Partial Public Class FlowTh3DCal4
             Tf(nbmax) = Tf(nbmax) / Tk(nbmax, mbh)
             Call System.Windows.Forms.Application.DoEvents()
             Call Solver2(mbh, nbmax)
-            g1.Dispose()
         End If
+        g1.Dispose()
+        f1.Dispose()
+        brush1.Dispose()
     End Sub
 
     '===============================================================

@@ -260,6 +260,8 @@ Partial Public Class FlowTh3DCal4
                 End If
 
                 Call Solver1SD(ierror, Mband, j1, j2, Kend1)
+                ' A failed block ends the solve, so no later block overwrites its negative ierror.
+                If ierror < 0 Then GoTo 2000
 
                 System.Windows.Forms.Application.DoEvents()
             Next i
@@ -274,7 +276,10 @@ Partial Public Class FlowTh3DCal4
             System.Windows.Forms.Application.DoEvents()
         Next j
 
+2000:
         MyGraphics.Dispose()
+        MyFont.Dispose()
+        aBrush.Dispose()
 
     End Sub
 
@@ -512,6 +517,8 @@ Partial Public Class FlowTh3DCal4
         Next j
 
         MyGraphics.Dispose()
+        MyFont.Dispose()
+        aBrush.Dispose()
     End Sub
     'Unsteady state analysis
     'Calculation of  temperatures
@@ -635,11 +642,12 @@ Partial Public Class FlowTh3DCal4
         ' Runs after the last unknown has been divided by its diagonal entry Tk(NST, Mband).
         Call Solver2(Mband, NST)
 
+2000:
         MyGraphics.Dispose()
+        MyFont.Dispose()
+        aBrush.Dispose()
 
         Return
-
-2000:
     End Sub
 
 

@@ -449,7 +449,9 @@ Partial Public Class FlowTh3DCal4
 		'       ******* Time Display *******
 		timestr = "残り " + timestr
 		ggs1.Clear(Color.White)
-		ggs1.DrawString(timestr, New System.Drawing.Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+		Dim fnt As New System.Drawing.Font("ＭＳ ゴシック", 9)
+		ggs1.DrawString(timestr, fnt, Brushes.Black, 1, 1)
+		fnt.Dispose()
 		ggs1.Dispose()
 	End Sub
 
@@ -472,7 +474,9 @@ Partial Public Class FlowTh3DCal4
 		'       ******* Time Display *******
 		timestr = "残り " + timestr
 		ggs1.Clear(Color.White)
-		ggs1.DrawString(timestr, New System.Drawing.Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+		Dim fnt As New System.Drawing.Font("ＭＳ ゴシック", 9)
+		ggs1.DrawString(timestr, fnt, Brushes.Black, 1, 1)
+		fnt.Dispose()
 		ggs1.Dispose()
 	End Sub
 

@@ -256,6 +256,9 @@ Partial Public Class FlowTh3DCal4
 				Msg = "ｿﾙﾊﾞｰ1でﾋﾟﾎﾞｯﾄが0になりました！"
 				MsgBox(Msg, MsgBoxStyle.OkOnly, "計算エラー")
 				ierror = -1
+				g.Dispose()
+				f.Dispose()
+				b.Dispose()
 				Return
 			End If
 
@@ -300,6 +303,8 @@ Partial Public Class FlowTh3DCal4
 			End If
 		Next k
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 
@@ -345,6 +350,9 @@ Partial Public Class FlowTh3DCal4
 				MsgBox("温度解析の変数番号" & LTrim(Str(mx)) & "で" & _
 					   "ピボット変数が０になりました。", MsgBoxStyle.OkOnly, Str0)
 				ierror = -1
+				g.Dispose()
+				f.Dispose()
+				b.Dispose()
 				Return
 			End If
 			' The range starts at the diagonal column, so xx(mh) = 1, and the elimination below
@@ -380,6 +388,8 @@ Partial Public Class FlowTh3DCal4
 			End If
 		Next mx
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 
@@ -428,6 +438,9 @@ Partial Public Class FlowTh3DCal4
 				Msg = "ｿﾙﾊﾞｰ1でﾋﾟﾎﾞｯﾄが0になりました！"
 				MsgBox(Msg, MsgBoxStyle.OkOnly, "計算エラー")
 				ierror = -1
+				g.Dispose()
+				f.Dispose()
+				b.Dispose()
 				Return
 			End If
 			For i2 = mh To i1
@@ -464,6 +477,8 @@ Partial Public Class FlowTh3DCal4
 			End If
 		Next mx
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 
@@ -505,6 +520,8 @@ Partial Public Class FlowTh3DCal4
 			Tf(kk) = Tf(kk) - ss
 		Next kk
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 
@@ -543,6 +560,8 @@ Partial Public Class FlowTh3DCal4
 			Tf(mx) = Tf(mx) - ss
 		Next mx
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 
@@ -577,6 +596,8 @@ Partial Public Class FlowTh3DCal4
 			Tf(mx) = Tf(mx) - ss
 		Next mx
 		g.Dispose()
+		f.Dispose()
+		b.Dispose()
 
 	End Sub
 

@@ -699,10 +699,10 @@ Partial Public Class FlowTh3DCal4
         th = VB.Int(rsec / 3600)
         rsec = rsec - th * 3600
         tm = VB.Int(rsec / 60)
-        ' Adding 1 before CInt pushes the seconds up. Example: 3725.4 s gives 1 h, 2 min and
-        ' CInt(6.4) = 6 s. VB.Str puts a leading space before non-negative numbers, so tima reads
-        ' " 1h 2min 6s".
-        ts = CInt(rsec + 1 - tm * 60)
+        ' The seconds are cut to whole ones, so they stay below 60. Example: 3725.4 s gives 1 h,
+        ' 2 min and Int(5.4) = 5 s. VB.Str puts a leading space before non-negative numbers, so
+        ' tima reads " 1h 2min 5s".
+        ts = VB.Int(rsec - tm * 60)
         tima = VB.Str(th) & "h" & VB.Str(tm) & "min" & VB.Str(ts) & "s"
     End Sub
     ''' <summary>

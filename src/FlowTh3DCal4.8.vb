@@ -151,6 +151,8 @@ Partial Public Class FlowTh3DCal4
                     MatrixCalc(m, Icv, Nvel, K, Tpo)
                     Iconv(m) = Icv
                     If Icv = 0 Then Nconv = 0
+                    ' A failed flow ends the pass, so no later flow overwrites its negative Nvel.
+                    If Nvel < 0 Then Exit For
                     '
                     Application.DoEvents()
                 Next
@@ -160,7 +162,7 @@ Partial Public Class FlowTh3DCal4
 
                 Application.DoEvents()
 
-                ' Nvel holds only the value from the last flow's MatrixCalc.
+                ' Nvel is negative when a flow's MatrixCalc failed.
                 If Nvel < 0 Then Exit For
 
                 ' Convergence needs every flow converged and at least two iterations. The first
@@ -454,6 +456,8 @@ Partial Public Class FlowTh3DCal4
         ' SwK is closed only here, so every write to it must come before this line.
         SwK.Close()
         oGraphics.Dispose()
+        oFont.Dispose()
+        oBrush.Dispose()
         Close()
     End Sub
 
