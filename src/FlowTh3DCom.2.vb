@@ -489,7 +489,7 @@ Partial Module FlowTh3DCom
                         ErrorDisp(1, num, s)
                         Exit Sub
                     End If
-                Else
+                ElseIf nb >= 1 And nb <= Nelem Then
                     '   内部面指定チェック
                     If KSelem(nb, nc) > 0 Then
                         num = num + 1
@@ -533,7 +533,7 @@ Partial Module FlowTh3DCom
                         ErrorDisp(1, num, s)
                         Exit Sub
                     End If
-                Else
+                ElseIf nb >= 1 And nb <= Nelem Then
                     '   内部面指定チェック
                     If KSelem(nb, nc) > 0 Then
                         num = num + 1
@@ -577,7 +577,7 @@ Partial Module FlowTh3DCom
                         ErrorDisp(1, num, s)
                         Exit Sub
                     End If
-                Else
+                ElseIf nb >= 1 And nb <= Nelem Then
                     '   内部面指定チェック
                     If KSelem(nb, nc) > 0 Then
                         num = num + 1

@@ -20,7 +20,7 @@ Partial Module FlowTh3DCom
         Dim nboundC As Integer
 
         'Open file for input.
-        Dim objReader As New System.IO.StreamReader(fxx)
+        Using objReader As New System.IO.StreamReader(fxx)
 
         ' The first line must be "プログラム名,FlowTherm3D". On a mismatch the routine returns before
         ' any array is resized, so the data already loaded stays as it was.
@@ -385,6 +385,7 @@ Partial Module FlowTh3DCom
         End If
 
         objReader.Close()
+        End Using
 
     End Sub
 

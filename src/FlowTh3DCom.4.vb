@@ -231,6 +231,7 @@ Partial Module FlowTh3DCom
         Else
             gr.DrawString(aa, mfs, Brushes.Gray, xb, yb)
         End If
+        mfs.Dispose()
     End Sub
     Public Sub DrawScale(ByVal dpixb As Single, ByVal dpiyb As Single, ByVal xlen As Single, ByVal ylen As Single, ByVal xmin As Single, ByVal xmax As Single, ByVal ymin As Single, ByVal ymax As Single) 'グラフ図面のスケール設定
         Dim zs As Single
@@ -718,6 +719,7 @@ Partial Module FlowTh3DCom
         Dim u As Single
         u = cpuUsage.NextValue
         If u = 0 Then u = My.Computer.Info.AvailablePhysicalMemory / 1024
+        cpuUsage.Dispose()
         Return u
     End Function
     ''' <summary>

@@ -561,11 +561,12 @@ Partial Module FlowTh3DCom
     ''' <summary>
     ''' Finds the scale of zb for RoundTreat. For zb of 1 or more, kind is 0 and nb is the number of
     ''' digits before the point minus 1 (345 gives 2). Below 1, kind is 1 and nb counts the places
-    ''' to the first significant digit (0.034 gives 2).
+    ''' to the first significant digit (0.034 gives 2). A negative zb takes the scale of its size,
+    ''' and zero gives kind 1 and nb 0.
     ''' </summary>
     Public Sub RoundPrep(ByRef kind As Integer, ByRef nb As Integer, ByVal zb As Single)
         Dim a As Single
-        a = zb
+        a = Math.Abs(zb)
         nb = 0
         If CInt(Int(a)) > 0 Then
             kind = 0
@@ -576,7 +577,7 @@ Partial Module FlowTh3DCom
             End While
         Else
             kind = 1
-            While CInt(a) <= 0
+            While CInt(a) <= 0 And a > 0
                 nb = nb + 1
                 a = a * 10.0
             End While

@@ -625,6 +625,7 @@ Partial Module FlowTh3DCom
         gr.FillPolygon(kBrush, kkPoint)
         '線を描きたい場合
         If kind > 0 Then gr.DrawPolygon(Pens.Black, kkPoint)
+        kBrush.Dispose()
         '
     End Sub
     Public Sub PDiffVelCalc(ByVal kfb As Integer, ByVal ik As Integer)

@@ -173,10 +173,10 @@ Partial Module FlowTh3DCom
             Dim xb, yb As Single
             xb = xbuf(i) : yb = ybuf(i)
             ' The first edge runs from vertex nmax to vertex 1, and later edges join consecutive
-            ' vertices up to nmax-1.
+            ' vertices up to nmax.
             x1 = xbuf2(nmax) : y1 = ybuf2(nmax)
             k1 = 0
-            For j = 1 To nmax - 1
+            For j = 1 To nmax
                 x2 = xbuf2(j) : y2 = ybuf2(j)
                 AreaCalc(area, x1, y1, x2, y2, xb, yb)
                 ' An area below epsA on any tested edge rules the point out. kh becomes 1 only if
@@ -588,7 +588,7 @@ Partial Module FlowTh3DCom
     Sub CfileIn1U(fxx As String)
         ' calcdefault file read
 
-        Dim sr As New System.IO.StreamReader(fxx)
+        Using sr As New System.IO.StreamReader(fxx)
         Dim cna As String
         For i = 1 To 3
             cna = sr.ReadLine()
@@ -612,6 +612,7 @@ Partial Module FlowTh3DCom
             Mstat = 0
         End If
         sr.Close()
+        End Using
     End Sub
 
     Sub CoordiChange(rlenb As Single)

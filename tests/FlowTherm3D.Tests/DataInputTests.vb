@@ -173,6 +173,13 @@ Public Class DataInputTests
         DataCheck(1, num)
         Assert.Equal(2, num)
         Assert.Equal({"データエラー|Error1  節点番号 194が使われていません！" & vbCrLf & "Error2  熱伝達データの番号 1で 内部面が指定されています！" & vbCrLf}, Dialogs.Seen)
+        ' Element number 25 (> Nelem) with a valid face, in each face kind that looks up KSelem.
+        KsurfAmb(2, 1) = 25
+        Nflux = 1 : ReDim KsurfFlux(1, 2) : KsurfFlux(1, 1) = 25 : KsurfFlux(1, 2) = 3
+        Nrad = 1 : ReDim KsurfRad(1, 2) : KsurfRad(1, 1) = 25 : KsurfRad(1, 2) = 3
+        Dialogs.Expect()
+        DataCheck(1, num)
+        Assert.Equal({"データエラー|Error1  節点番号 194が使われていません！" & vbCrLf & "Error2  熱流束境界の番号 1で 要素番号が 25になっています！" & vbCrLf & "Error3  熱伝達データの番号 1で 内部面が指定されています！" & vbCrLf & "Error4  熱伝達データの番号 2で 要素番号が 25になっています！" & vbCrLf & "Error5  熱放射データの番号 1で 要素番号が 25になっています！" & vbCrLf}, Dialogs.Seen)
     End Sub
 
     <Fact>

@@ -63,6 +63,13 @@ Public Class StructureDrawTests
         DfileOutU(saved)
         Assert.Contains("熱伝達境界の面の数, 26", File.ReadAllText(saved))
         f.Close()
+        ' SurfPileCheck's overlap test (AreaCheck) on the unit square: (0.5, 2) is outside only across
+        ' the edge from vertex 3 to vertex 4, (0.5, 0.5) is inside.
+        Dim kh As Integer, sx = New Single() {0, 0, 1, 1, 0}, sy = New Single() {0, 0, 0, 1, 1}
+        AreaCheck(kh, 4, 0.0001F, New Single() {0, 0.5F, 0.5F, 0.5F, 0.5F}, sx, New Single() {0, 2, 2, 2, 2}, sy)
+        Assert.Equal(0, kh)
+        AreaCheck(kh, 4, 0.0001F, New Single() {0, 0.5F, 0.5F, 0.5F, 0.5F}, sx, New Single() {0, 0.5F, 0.5F, 0.5F, 0.5F}, sy)
+        Assert.Equal(1, kh)
     End Sub
 
     <Fact>
