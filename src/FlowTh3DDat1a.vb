@@ -5,7 +5,7 @@ Option Explicit On
 Public Class FlowTh3DDat1a
 
     ''' <summary>
-    ''' Snapshot of the grid taken before each paste, indexed (column, row): 13 columns by Nmat
+    ''' Snapshot of the table taken before each paste, indexed (column, row): 13 columns by Nmat
     ''' rows, column 0 being the material number. Stays Nothing until the first paste.
     ''' </summary>
     Dim DataBuf(,) As String
@@ -137,7 +137,9 @@ Public Class FlowTh3DDat1a
 
         '貼り付け開始点の特定
         Jc = DataGrid1.CurrentCell.ColumnIndex
-        Jr = DataGrid1.CurrentCell.RowIndex
+        ' In a grid sorted by a column header the current row is mapped to its material; the
+        ' paste runs on in material order, as the rebuilt grid shows it.
+        Jr = Dtx.Rows.IndexOf(DataGrid1.CurrentRow.DataBoundItem.Row)
 
         Inum = Jr
         Jnum = DataGrid1.FirstDisplayedScrollingColumnIndex
@@ -149,10 +151,11 @@ Public Class FlowTh3DDat1a
         NumComx = 12
         ReDim DataBuf(NumComx, NumMatx)
 
-        ' The undo snapshot is taken after MDatStore, so it includes typed edits.
+        ' The undo snapshot is taken after MDatStore, so it includes typed edits. It is read from
+        ' the table, whose rows stay in material order when the grid is sorted.
         For Jdat = 0 To NumMatx
             For Jcom = 0 To NumComx
-                DataBuf(Jcom, Jdat) = DataGrid1.Item(Jcom, Jdat).Value
+                DataBuf(Jcom, Jdat) = Dtx.Rows(Jdat).Item(Jcom)
             Next Jcom
         Next Jdat
 
@@ -197,6 +200,10 @@ Public Class FlowTh3DDat1a
     End Sub
 
     Private Sub FlowThL2DDat1a_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' A cleared cell is kept as "" (Val reads 0), not as a database null, and there is one
+        ' row per material, so the grid deletes no rows.
+        DataGrid1.DefaultCellStyle.DataSourceNullValue = ""
+        DataGrid1.AllowUserToDeleteRows = False
         Call MDatDisp()
     End Sub
 

@@ -896,7 +896,9 @@ Public Class FlowTh3DDat2
         ' A trailing line break leaves an empty last entry, which is not counted as a row.
         If strLine(nline - 1) = "" Then nline = nline - 1
         icol = DataGrid1.CurrentCell.ColumnIndex
-        irowc = DataGrid1.CurrentCell.RowIndex
+        ' In a grid sorted by a column header the current row is mapped to its record; the paste
+        ' runs on in record order, as the rebuilt grid shows it.
+        irowc = Dtx.Rows.IndexOf(DataGrid1.CurrentRow.DataBoundItem.Row)
         Inum = irowc
         Jnum = icol
         ' Stored as stage + 1 so that 0 can mean nothing has been pasted yet.
@@ -957,13 +959,15 @@ Public Class FlowTh3DDat2
                 jmax = 1
                 Call TinitStore()
         End Select
+        ' Rows deleted by the store can leave the current row past the last one.
+        If Inum > imax Then Inum = imax
         '取り消し用に現在のデータを保存
         ReDim DataBuf(jmax, imax)
-        ' The snapshot is read from the grid, not from the arrays, so it holds what was on screen
-        ' before the paste.
+        ' The snapshot is read from the grid's table, not from the arrays, so it holds what was on
+        ' screen before the paste, in record order even when the grid is sorted.
         For i = 0 To imax
             For j = 1 To jmax
-                DataBuf(j, i) = CStr(DataGrid1(j, i).Value)
+                DataBuf(j, i) = CStr(Dtx.Rows(i).Item(j))
             Next j
         Next i
         '貼り付け
@@ -2043,9 +2047,9 @@ Public Class FlowTh3DDat2
                 ste = ste + delimiter
                 Try
                     std = InputBox(ste, "一括コピー", "")
-                    ' An empty reply leaves the sub at once, skipping the rebuild and the change
-                    ' flags below.
-                    If std = "" Then Exit Sub
+                    ' An empty reply, which is also what Cancel returns, ends the loop, and the
+                    ' grid is rebuilt with the copies done so far.
+                    If std = "" Then Exit Do
                     javisf = Val(std)
                 Catch
                     Exit Do
@@ -2055,7 +2059,7 @@ Public Class FlowTh3DDat2
                 ste = "次に、コピー先の開始" & st & "を入力してください。"
                 Try
                     std = InputBox(ste, "一括コピー", "")
-                    If std = "" Then Exit Sub
+                    If std = "" Then Exit Do
                     jstart = Val(std)
                 Catch
                     Exit Do
@@ -2063,7 +2067,7 @@ Public Class FlowTh3DDat2
                 ste = "最後に、コピー先の終了" & st & "を入力してください。"
                 Try
                     std = InputBox(ste, "一括コピー", "")
-                    If std = "" Then Exit Sub
+                    If std = "" Then Exit Do
                     jfinl = Val(std)
                 Catch
                     Exit Do
@@ -2193,6 +2197,10 @@ Public Class FlowTh3DDat2
     Private Sub FlowTh3DDat2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim i As Integer
+        ' A cleared cell is kept as "" (Val reads 0), not as a database null, and rows are deleted
+        ' by a -1 number, not by the grid.
+        DataGrid1.DefaultCellStyle.DataSourceNullValue = ""
+        DataGrid1.AllowUserToDeleteRows = False
         '代表選択画面へ
         If FlowTh3DCom.Koption(2) > 0 Then
             FlowTh3DCom.KStage = 0

@@ -2398,6 +2398,10 @@ Public Class FlowTh3DDraw2
     ''' In single mode, each setCheck must run before its Disp, because Disp reads Ndata and KDset.
     ''' </summary>
     Private Sub FlowTh3DDraw2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' A cleared cell is kept as "" (Val reads 0), not as a database null, and records are
+        ' deleted by a -1 number, not by the grid, whose last row is the add row.
+        DataGrid1.DefaultCellStyle.DataSourceNullValue = ""
+        DataGrid1.AllowUserToDeleteRows = False
         If KDrawDatMod = 0 Then
             Select Case KmouseDset
                 Case 1

@@ -5,9 +5,13 @@ Public Class FlowTh3DMenu
 
     ''' <summary>
     ''' Fm and InOut are set before AnalDat6 is created. InOut 0 matches the "load file" menu, while
-    ''' saving uses 1. Unlike that menu, there is no DataStoreCheck here.
+    ''' saving uses 1. As in that menu, DataStoreCheck runs first, while Fm still names the changed
+    ''' file.
     ''' </summary>
     Private Sub UFileAOpen(ByVal i As Integer)
+        Dim iedit As Integer
+        DataStoreCheck(iedit)
+        If iedit = 7 Then Exit Sub ' データ非保存で中断
         Fm = UFileA(i)
         InOut = 0
         Dim AnalDat6 As New AnalDat6

@@ -114,6 +114,9 @@ Public Class DataInputTests
         Dim w7 = VfixP(7, 3)
         Inputs.Enqueue("7") : Inputs.Enqueue("2") : Inputs.Enqueue("5") : Inputs.Enqueue("-1")
         f.Button3.PerformClick()
+        ' Cancelled (an empty reply) after a copy: the copy is shown and kept.
+        Inputs.Enqueue("7") : Inputs.Enqueue("13") : Inputs.Enqueue("13") : Inputs.Enqueue("")
+        f.Button3.PerformClick()
         Do Until f.IsDisposed
             f.DataGrid1.CurrentCell = f.DataGrid1(1, f.DataGrid1.RowCount - 1)
             stages.Add(f.Label1.Text & Val(f.DataGrid1.CurrentRow.Cells(0).Value))
@@ -121,6 +124,7 @@ Public Class DataInputTests
         Loop
         Assert.Equal({"速度・圧力固定の節点の入力21", "速度・圧力固定の面の入力4", "温度固定の面の入力4", "熱伝達境界の入力8"}, stages)
         Assert.Equal({0.75F, 0.75F, 0.75F, 0.0F}, {VfixP(2, 3), VfixP(5, 3), w7, VfixP(6, 3)})
+        Assert.Equal(0.75F, VfixP(13, 3))
         Opened(Of FlowTh3DDat1)().Close()
     End Sub
 
@@ -155,7 +159,35 @@ Public Class DataInputTests
         f.Button6.PerformClick()
         Assert.Equal(7, Namb)
         Assert.Equal({14, 24, 4}, {KsurfAmb(6, 1), KsurfAmb(7, 1), KsurfAmb(7, 2)})
+        ' The current row itself marked: it is gone after the store, and the paste adds no row.
+        Type(f.DataGrid1, 6, "-1")
+        f.DataGrid1.CurrentCell = f.DataGrid1(1, 6)
+        f.Button6.PerformClick()
+        Assert.Equal(6, Namb)
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MaterialGridSortedPastedUndoneClearedAndSet()
+        LoadSample(Dir)
+        Dim m As New FlowTh3DDat1a
+        m.Show()
+        Dialogs.Pump()
+        Dim g = m.DataGrid1
+        g.Sort(g.Columns(2), ComponentModel.ListSortDirection.Descending)
+        Clipboard.SetText("9" & vbCrLf)
+        g.CurrentCell = g(2, 0)
+        m.Button4.PerformClick()
+        Assert.Equal({1.0F, 9.0F}, {Rou(1), Rou(2)})
+        m.Button5.PerformClick()
+        Assert.Equal({1.0F, 2.0F}, {Rou(1), Rou(2)})
+        ' A cleared cell holds the style's DataSourceNullValue, as .NET's grid stores an empty entry.
+        g(3, 0).Value = g(3, 0).InheritedStyle.DataSourceNullValue
+        g.Rows(1).Selected = True
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+        m.Button1.PerformClick()
+        Assert.Equal({0.0F, 1.0F}, {Ctherm(1), Ctherm(2)})
+        Opened(Of FlowTh3DDat2)().Close()
     End Sub
 
     <Fact>

@@ -15,6 +15,13 @@ Public Class StartTests
             Assert.Equal({False, True, False}, {menu.MenuOpt1.Checked, menu.MenuOpt2.Checked, menu.MenuOpt3.Checked})
             Assert.Equal({"1: a.dat", "2: b.dat"}, {menu.UseFileA1.Text, menu.UseFileA2.Text})
             Assert.False(menu.UseFileA3.Enabled)
+            FlowTh3DCom.Fm = "x.dat"
+            KdataChange = 1
+            Dialogs.Expect(DialogResult.No)
+            menu.UseFileA1.PerformClick()
+            Assert.Equal({"データ変更の警告|x.datファイルが変更されていますが、保存なしでよいですか？"}, Dialogs.Seen)
+            Assert.Empty(Application.OpenForms.OfType(Of AnalDat6)())
+            KdataChange = 0
             menu.Close()
         Finally
             File.Delete(Path.Combine(dir, "FlowTh3DMenu.tmp"))
