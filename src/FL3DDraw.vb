@@ -364,6 +364,7 @@ Public Class FL3DDraw
         Line1 = Line1 & "    Y座標 " & Str(AxisMin(2)) & "～" & Str(AxisMax(2))
         Line1 = Line1 & "    Z座標 " & Str(AxisMin(3)) & "～" & Str(AxisMax(3))
         gr.DrawString(Line1, myFont, mybrush, 10, 10)
+        myFont.Dispose() : mybrush.Dispose()
 
         Call SurfaceDraw2(gr, KE1, KE2, 1)
 
@@ -724,6 +725,7 @@ Public Class FL3DDraw
                 End If
             End If
         Next
+        myFont1.Dispose() : myFont2.Dispose()
     End Sub
 
     Private Sub TextDispAll()
@@ -812,7 +814,7 @@ Public Class FL3DDraw
                 End If
             Case Windows.Forms.MouseButtons.Middle
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-                    Xm0 = e.X : Ym0 = e.Y
+                    Xm0 = e.X : Ym0 = e.Y : Xm1 = Xm0 : Ym1 = Ym0
                 End If
                 Exit Sub
             Case Windows.Forms.MouseButtons.Right
@@ -866,8 +868,9 @@ Public Class FL3DDraw
                             Call DrawFocusRect2()
                             KmouseDrag = 1
                         End If
-                        Xmb = e.X : Ymb = e.Y
-                        Xmouse(2) = Xmb : Ymouse(2) = Ymb
+                        ' Xmb, Ymb keep the press point, the fixed corner of the frame.
+                        Xmouse(1) = Xmb : Ymouse(1) = Ymb
+                        Xmouse(2) = e.X : Ymouse(2) = e.Y
                         If Xmouse(1) > Xmouse(2) Then
                             k = Xmouse(1) : Xmouse(1) = Xmouse(2) : Xmouse(2) = k
                         End If
@@ -1090,6 +1093,7 @@ Public Class FL3DDraw
         ' The image is always printed at 600×450 and scaled from whatever size the box currently
         ' has.
         gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
+        myFont1.Dispose() : myFont2.Dispose() : mybrush.Dispose()
     End Sub
     Private Sub RadioButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.Click
         KwallDisp = 0

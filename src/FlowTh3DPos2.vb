@@ -7,52 +7,52 @@ Public Class FlowTh3DPos2
         Dim cc As String
         Dim fp2 As Single
 
-        Dim fp As New StreamReader(fxx)
+        Using fp As New StreamReader(fxx)
 
-        '計算種類、次元数、計算パラメータ
-        Dim x00() As String
-        Do
-            cc = fp.ReadLine
-            x00 = Split(cc, ",")
-        Loop Until x00(0) = "解析種類（0:定常、1:非定常）"
-        Mstat = CInt(x00(1))
-        If (Mstat > 0) Then
-            cc = fp.ReadLine
-            x00 = Split(cc, ",")
-            TimeMax = CSng(x00(1))
-            Ntime = CInt(x00(3))
-        End If
-        If (Mstat = 0) Then
-            k1 = 1
-            k2 = 1
-        Else
-            If (Kvalue < 3) Then
-                k1 = 0
-            Else
-                k1 = 1
-            End If
-            k2 = Ntime
-        End If
-        i1 = 0
-        ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
-        ' and 100 after the last.
-        fp2 = CSng(k2 - k1 + 1)
-        For n = k1 To k2
-            For fd = 1 To MFlow
-                Do
-                    cc = fp.ReadLine
-                Loop Until cc = "＊＊ 速度・圧力の出力 ＊＊"
+            '計算種類、次元数、計算パラメータ
+            Dim x00() As String
+            Do
                 cc = fp.ReadLine
-                ' i1 is shared across every time step and flow block, so z1 and z2 hold the range
-                ' over all steps read, not only the selected Ktime.
-                Call VarDataU(i1, fd, z1, z2, fp)
-            Next fd
-            'プログレスバーへの出力
-            ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / fp2)
-            ' The file is read on the UI thread, so this lets the progress bar repaint.
-            Application.DoEvents()
-        Next n
-        fp.Close()
+                x00 = Split(cc, ",")
+            Loop Until x00(0) = "解析種類（0:定常、1:非定常）" Or cc Is Nothing
+            Mstat = CInt(x00(1))
+            If (Mstat > 0) Then
+                cc = fp.ReadLine
+                x00 = Split(cc, ",")
+                TimeMax = CSng(x00(1))
+                Ntime = CInt(x00(3))
+            End If
+            If (Mstat = 0) Then
+                k1 = 1
+                k2 = 1
+            Else
+                If (Kvalue < 3) Then
+                    k1 = 0
+                Else
+                    k1 = 1
+                End If
+                k2 = Ntime
+            End If
+            i1 = 0
+            ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
+            ' and 100 after the last.
+            fp2 = CSng(k2 - k1 + 1)
+            For n = k1 To k2
+                For fd = 1 To MFlow
+                    Do
+                        cc = fp.ReadLine
+                    Loop Until cc = "＊＊ 速度・圧力の出力 ＊＊" Or cc Is Nothing
+                    cc = fp.ReadLine
+                    ' i1 is shared across every time step and flow block, so z1 and z2 hold the range
+                    ' over all steps read, not only the selected Ktime.
+                    Call VarDataU(i1, fd, z1, z2, fp)
+                Next fd
+                'プログレスバーへの出力
+                ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / fp2)
+                ' The file is read on the UI thread, so this lets the progress bar repaint.
+                Application.DoEvents()
+            Next n
+        End Using
     End Sub
 
     Private Sub VarDataU(ByRef ic As Integer, ByVal kfb As Integer, ByRef z1 As Single, ByRef z2 As Single, ByVal sr As StreamReader)
@@ -96,6 +96,10 @@ Public Class FlowTh3DPos2
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
 
+        If Not IsNumeric(TextBox1.Text) Or Not IsNumeric(TextBox2.Text) Or Not IsNumeric(TextBox3.Text) Then
+            MsgBox("表示変数MIN・MAXと表示分割数を数値で入力してください！", MsgBoxStyle.OkOnly, "入力エラー")
+            Exit Sub
+        End If
         VdispMin = CSng(TextBox1.Text)
         VdispMax = CSng(TextBox2.Text)
         NDisp = CInt(TextBox3.Text)
@@ -223,7 +227,14 @@ Public Class FlowTh3DPos2
         ReDim Tfp(Npoint)
 
         '節点データの入力
-        Call CfileInputU(Fy, zMin, zMax)
+        ' A file that ends before a block that is looked for throws in the reads after the search.
+        Try
+            Call CfileInputU(Fy, zMin, zMax)
+        Catch
+            MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー")
+            Me.Close()
+            Return
+        End Try
         If (VdispMin = 0 And VdispMax = 0) Then
             VdispMin = zMin
             VdispMax = zMax

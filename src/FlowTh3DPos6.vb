@@ -26,57 +26,58 @@ Public Class FlowTh3DPos6
         Dim kd, kp, k1, k3 As Integer
         Dim fin As StreamReader
         fin = New StreamReader(fxx)
-        Dim bufd() As String
+        Using fin
+            Dim bufd() As String
 
-        If Mstat = 0 Then
-            For kd = 1 To MFlow
+            If Mstat = 0 Then
+                For kd = 1 To MFlow
 ' Lines are skipped until the next flow-path header, so rows between blocks are ignored.
-TagC:           bufd = fin.ReadLine.Split(",")
-                If bufd(0) <> "流路番号" Then GoTo TagC
+TagC:               bufd = fin.ReadLine.Split(",")
+                    If bufd(0) <> "流路番号" Then GoTo TagC
 
-                fin.ReadLine() ' 節点番号
-                fin.ReadLine() ' 温度
-                fin.ReadLine() ' 流速
+                    fin.ReadLine() ' 節点番号
+                    fin.ReadLine() ' 温度
+                    fin.ReadLine() ' 流速
 
-                For kp = 1 To NpointF(kd)
-                    ' NumTransRP maps node kp of flow path kd to a global node, whose components
-                    ' go to Tfp(3k3-2) to Tfp(3k3). Node 4, for example, fills 10 to 12.
-                    k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
+                    For kp = 1 To NpointF(kd)
+                        ' NumTransRP maps node kp of flow path kd to a global node, whose components
+                        ' go to Tfp(3k3-2) to Tfp(3k3). Node 4, for example, fills 10 to 12.
+                        k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
 
-                    bufd = fin.ReadLine().Split(",")
-                    Tfp(k1) = CType(bufd(1), Single)
-                    Tfp(k1 + 1) = CType(bufd(2), Single)
-                    Tfp(k1 + 2) = CType(bufd(3), Single)
-                Next kp
-            Next kd
-        Else
+                        bufd = fin.ReadLine().Split(",")
+                        Tfp(k1) = CType(bufd(1), Single)
+                        Tfp(k1 + 1) = CType(bufd(2), Single)
+                        Tfp(k1 + 2) = CType(bufd(3), Single)
+                    Next kp
+                Next kd
+            Else
 
-TagNoUse:   bufd = fin.ReadLine.Split(",")
-            If bufd(0) <> "＜時間メッシュ番号、時間＞" Then GoTo TagNoUse
-            ' Blocks for other time steps are skipped.
-            If CInt(bufd(1)) <> kset Then GoTo TagNoUse
+TagNoUse:       bufd = fin.ReadLine.Split(",")
+                If bufd(0) <> "＜時間メッシュ番号、時間＞" Then GoTo TagNoUse
+                ' Blocks for other time steps are skipped.
+                If CInt(bufd(1)) <> kset Then GoTo TagNoUse
 
-            For kd = 1 To MFlow    ' 流路ループ
-TagD:           bufd = fin.ReadLine.Split(",")
-                If bufd(0) <> "流路番号" Then GoTo TagD
+                For kd = 1 To MFlow    ' 流路ループ
+TagD:               bufd = fin.ReadLine.Split(",")
+                    If bufd(0) <> "流路番号" Then GoTo TagD
 
-                ' In a time-step block only two header lines follow the flow-path line, not three
-                ' as in the single set.
-                fin.ReadLine() ' 節点番号
-                fin.ReadLine() ' 温度
+                    ' In a time-step block only two header lines follow the flow-path line, not three
+                    ' as in the single set.
+                    fin.ReadLine() ' 節点番号
+                    fin.ReadLine() ' 温度
 
-                For kp = 1 To NpointF(kd)   ' 節点ループ
-                    k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
+                    For kp = 1 To NpointF(kd)   ' 節点ループ
+                        k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
 
-                    bufd = fin.ReadLine().Split(",")
-                    Tfp(k1) = CType(bufd(1), Single)
-                    Tfp(k1 + 1) = CType(bufd(2), Single)
-                    Tfp(k1 + 2) = CType(bufd(3), Single)
-                Next kp
-            Next kd
-        End If
+                        bufd = fin.ReadLine().Split(",")
+                        Tfp(k1) = CType(bufd(1), Single)
+                        Tfp(k1 + 1) = CType(bufd(2), Single)
+                        Tfp(k1 + 2) = CType(bufd(3), Single)
+                    Next kp
+                Next kd
+            End If
 
-        fin.Close()
+        End Using
 
     End Sub
     Private Sub CfileInput2U(ByVal fxx As String)
@@ -457,6 +458,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Dim radius2 As Single = 2.0 * radius
         pne.DashStyle = Drawing2D.DashStyle.Solid
         gr.DrawEllipse(pne, dxx - radius, dyy - radius, radius2, radius2)
+        pne.Dispose()
         dxx = dxx - radius
 
         ' Within 121 px of the right edge, the text moves left by 7 px per character of the
@@ -819,7 +821,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
                 End If
             Case MouseButtons.Middle
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-                    Xm0 = e.X : Ym0 = e.Y
+                    Xm0 = e.X : Ym0 = e.Y : Xm1 = Xm0 : Ym1 = Ym0
                 End If
             Case MouseButtons.Right
                 If KrearTreat > 0 Then
@@ -857,8 +859,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
                         If KmouseDrag > 1 Then
                             DrawFocusRect2() : KmouseDrag = 1
                         End If
-                        Xmb = e.X : Ymb = e.Y
-                        Xmouse(2) = Xmb : Ymouse(2) = Ymb
+                        ' Xmb, Ymb keep the press point, the fixed corner of the frame.
+                        Xmouse(1) = Xmb : Ymouse(1) = Ymb
+                        Xmouse(2) = e.X : Ymouse(2) = e.Y
                         If Xmouse(1) > Xmouse(2) Then
                             kx = Xmouse(1) : Xmouse(1) = Xmouse(2) : Xmouse(2) = kx
                         End If
@@ -1088,6 +1091,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
 
         ' The image is printed at 600 x 450 whatever the bitmap size.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
+        f12.Dispose() : f10.Dispose() : b.Dispose()
     End Sub
     Private Sub FlowTh3DPos6_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         ' This runs on every activation, including return from the plane-cut form. A set
@@ -1148,7 +1152,14 @@ TagD:           bufd = fin.ReadLine.Split(",")
             Button2.Text = "戻る" : time = TimeMax * Ktime / Ntime : LabBuf2 = "時間＝" + Str(time)
         End If
 
-        CfileInput1U(Ktime, Fy)
+        ' A file that lacks the block it looks for (a run stopped early) throws in the reads.
+        Try
+            CfileInput1U(Ktime, Fy)
+        Catch
+            MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー")
+            Me.Close()
+            Return
+        End Try
         Label1.Text = Title
         KrearTreat = 1
         KcomSide = 1 : KdispFlow = 0

@@ -30,6 +30,10 @@ Public Class ContourTests
         Dim p2 As New FlowTh3DPos2
         p2.Show() : Dialogs.Pump()
         p2.TextBox4.Text = "3"
+        p2.TextBox3.Text = ""
+        p2.Button1.PerformClick()
+        Assert.Equal({"入力エラー|表示変数MIN・MAXと表示分割数を数値で入力してください！"}, Dialogs.Seen)
+        p2.TextBox3.Text = "10"
         p2.Button1.PerformClick() : Dialogs.Pump()
         Assert.Equal(rows.Select(Function(r) CSng(r(4))), rows.Select(Function(r) Tfp(CInt(r(0)))))
         Kvalue = 2

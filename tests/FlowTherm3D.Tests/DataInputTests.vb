@@ -178,6 +178,18 @@ Public Class DataInputTests
     <Fact>
     Public Sub ResultBecomesInitialValuesSavedAndUsed()
         Dim fy = SampleResult(Dir, 0)
+        ' A result that ends before its temperatures is refused and closed; no initial values are set.
+        Dim cut = Path.Combine(Dir, "cut.rep")
+        File.WriteAllLines(cut, File.ReadAllLines(fy).TakeWhile(Function(l) l <> "＊＊ 温度の出力 ＊＊"))
+        Dialogs.Expect()
+        Dim f0 As New FL3DDat4
+        f0.Show()
+        f0.TextBox2.Text = cut
+        f0.Button1.PerformClick()
+        Assert.Equal({"データエラー|解析結果ファイルではありません！"}, Dialogs.Seen)
+        Assert.Equal({0, 0}, {InitDataV, InitDataT})
+        File.Open(cut, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        f0.Close()
         Dialogs.Expect(DialogResult.Yes)
         Dim f As New FL3DDat4
         f.Show()

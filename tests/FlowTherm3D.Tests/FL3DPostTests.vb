@@ -32,7 +32,7 @@ Public Class FL3DPostTests
     End Function
 
     Private Shared Function Opened(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().LastOrDefault()
+        Return Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) Not f.IsDisposed)
     End Function
 
     ''' <summary>Forgets the result header and the model, so that FL3DPost must set them.</summary>
@@ -61,6 +61,11 @@ Public Class FL3DPostTests
         ' W of the outlet: largest in the middle, 0 on the wall.
         Assert.True(Tfp(3 * 183) > Tfp(3 * 179) AndAlso Tfp(3 * 179) > 0.5)
         Assert.Equal(0, Tfp(3 * 173))
+        ' A frame dragged up and left runs from the press point to the pointer.
+        StructureDrawTests.Raise(p6.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 300, 300, 0))
+        StructureDrawTests.Raise(p6.PictureBox1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 250, 250, 0))
+        StructureDrawTests.Raise(p6.PictureBox1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 200, 200, 0))
+        Assert.Equal(New Drawing.Rectangle(200, 200, 100, 100), GetType(FlowTh3DPos6).GetField("XYfocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(p6))
     End Sub
 
     <Fact>
@@ -108,6 +113,31 @@ Public Class FL3DPostTests
         Assert.Equal({"データエラー|解析結果ファイルではありません！", "オープンエラー|結果データファイルが開けません！"}, Dialogs.Seen)
         Assert.Same(f, Application.OpenForms.OfType(Of FL3DPost)().First())
         Assert.Null(Opened(Of FlowTh3DPos6)())
+        ' Result files that end early are refused by the form that reads them, which closes and
+        ' lets the file go (it is written again for the next case).
+        Dim dir = WorkDir()
+        Dim steady = File.ReadAllLines(SampleResult(dir, 0)), unsteady = File.ReadAllLines(SampleResult(dir, 1))
+        Dim cut = Path.Combine(dir, "cut.rep")
+        Dim fiveSteps = unsteady.TakeWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 5,")).ToArray()
+        Dim refused = Sub(kind As Integer, lines As IEnumerable(Of String))
+                          File.WriteAllLines(cut, lines)
+                          Dialogs.Expect()
+                          Post(kind, cut)
+                          If kind = 0 Then
+                              Opened(Of FlowTh3DPos5)().TextBox1.Text = "10"
+                              Opened(Of FlowTh3DPos5)().Button1.PerformClick()
+                          End If
+                          Assert.Equal({"データエラー|解析結果ファイルではありません！"}, Dialogs.Seen)
+                      End Sub
+        refused(2, steady.TakeWhile(Function(l) l <> "＜最低・最高温度データ＞"))
+        refused(2, fiveSteps)
+        Assert.Null(Opened(Of FlowTh3DPos1T)())
+        refused(1, steady.Where(Function(l, i) i <> 3))    ' no 解析種類 line
+        refused(1, fiveSteps)
+        Assert.Null(Opened(Of FlowTh3DPos2)())
+        refused(0, fiveSteps)                              ' FlowTh3DPos5, then the last time mesh
+        Assert.Null(Opened(Of FlowTh3DPos6)())
+        File.Open(cut, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
     End Sub
 
     <Fact>

@@ -4,7 +4,7 @@ Imports System.Reflection
 <Collection("program")>
 Public Class StructureDrawTests
     ''' <summary>Raises a protected On... event method of a control, as the window system would.</summary>
-    Private Shared Sub Raise(c As Control, name As String, a As EventArgs)
+    Friend Shared Sub Raise(c As Control, name As String, a As EventArgs)
         c.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.FlattenHierarchy).Invoke(c, {a})
     End Sub
 
@@ -99,6 +99,28 @@ Public Class StructureDrawTests
         del.Stop()
         Assert.Equal({"処理終了|データ変更を終了しました。"}, Dialogs.Seen)
         Assert.Equal(24, KdrawElem.Sum())
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DragFrameAndPanStartAtThePress()
+        Dim f = OpenDrawing()
+        Dim field = Function(name As String) GetType(FL3DDraw).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+        ' A frame dragged up and left runs from the press point to the pointer.
+        Raise(f.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 300, 300, 0))
+        Raise(f.PictureBox1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 250, 250, 0))
+        Raise(f.PictureBox1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 200, 200, 0))
+        Assert.Equal(New Drawing.Rectangle(200, 200, 100, 100), field("XYfocus"))
+        Dialogs.Expect(DialogResult.No)
+        Raise(f.PictureBox1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 200, 200, 0))
+        ' A middle click without a move, after a pan, leaves the pan as it is.
+        Raise(f.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Middle, 1, 100, 100, 0))
+        Raise(f.PictureBox1, "OnMouseMove", New MouseEventArgs(MouseButtons.Middle, 0, 150, 120, 0))
+        Raise(f.PictureBox1, "OnMouseUp", New MouseEventArgs(MouseButtons.Middle, 1, 150, 120, 0))
+        Assert.Equal({50.0F, 20.0F}, {field("Xmove"), field("Ymove")})
+        Raise(f.PictureBox1, "OnMouseDown", New MouseEventArgs(MouseButtons.Middle, 1, 200, 200, 0))
+        Raise(f.PictureBox1, "OnMouseUp", New MouseEventArgs(MouseButtons.Middle, 1, 200, 200, 0))
+        Assert.Equal({50.0F, 20.0F}, {field("Xmove"), field("Ymove")})
         f.Close()
     End Sub
 
