@@ -29,48 +29,48 @@ Public Class FL3DDat4
         Dim Temp(FlowTh3DCom.Npoint) As Single
 
         Using objReader As System.IO.StreamReader = New System.IO.StreamReader(fxx)
-            '      ----- 時刻\番目の初期値を持つ場合 -----
-            If FlowTh3DCom.Mstat > 0 Then
-                Mstat1 = FlowTh3DCom.Ntime
-                ' Skips Ntime+1 time-step headers so reading starts at the final step's block. For
-                ' example, Ntime = 3 skips four headers. If a header is absent, ReadLine returns
-                ' Nothing at end of file and Split throws.
-                For m = 0 To Mstat1
-L302:               s = objReader.ReadLine()
-                    data = s.Split(",")
-                    If data(0) <> "＜時間メッシュ番号、時間＞" Then GoTo L302
-                Next m
-            End If
-
-            For j = 1 To FlowTh3DCom.MFlow
-L320:           s = objReader.ReadLine()
+        '      ----- 時刻\番目の初期値を持つ場合 -----
+        If FlowTh3DCom.Mstat > 0 Then
+            Mstat1 = FlowTh3DCom.Ntime
+            ' Skips Ntime+1 time-step headers so reading starts at the final step's block. For
+            ' example, Ntime = 3 skips four headers. If a header is absent, ReadLine returns
+            ' Nothing at end of file and Split throws.
+            For m = 0 To Mstat1
+L302:           s = objReader.ReadLine()
                 data = s.Split(",")
-                If data(0) <> "流路番号" Then GoTo L320
-                s = objReader.ReadLine()
-                s = objReader.ReadLine()
-                ' Steady results (Mstat = 0) have one more header line before the node rows.
-                If FlowTh3DCom.Mstat = 0 Then s = objReader.ReadLine()
-                For m = 1 To FlowTh3DCom.NpointF(j)
-                    s = objReader.ReadLine()
-                    data = s.Split(",")
-                    ' Column 0 is the node number and indexes Velo. It must lie in 0..Npoint.
-                    k = CInt(data(0))
-                    For n = 1 To 4
-                        Velo(k, n) = CSng(data(n))
-                    Next n
-                Next m
-            Next j
-            ' At the end of the file s is Nothing, so the search stops and the Split below throws.
-L323:       s = objReader.ReadLine()
-            If s <> "＊＊ 温度の出力 ＊＊" And s IsNot Nothing Then GoTo L323
+                If data(0) <> "＜時間メッシュ番号、時間＞" Then GoTo L302
+            Next m
+        End If
 
+        For j = 1 To FlowTh3DCom.MFlow
+L320:       s = objReader.ReadLine()
+            data = s.Split(",")
+            If data(0) <> "流路番号" Then GoTo L320
             s = objReader.ReadLine()
-            For i = 1 To FlowTh3DCom.Npoint
+            s = objReader.ReadLine()
+            ' Steady results (Mstat = 0) have one more header line before the node rows.
+            If FlowTh3DCom.Mstat = 0 Then s = objReader.ReadLine()
+            For m = 1 To FlowTh3DCom.NpointF(j)
                 s = objReader.ReadLine()
                 data = s.Split(",")
-                ' Temperature is column 2. Rows are taken in node order 1..Npoint.
-                Temp(i) = CSng(data(2))
-            Next i
+                ' Column 0 is the node number and indexes Velo. It must lie in 0..Npoint.
+                k = CInt(data(0))
+                For n = 1 To 4
+                    Velo(k, n) = CSng(data(n))
+                Next n
+            Next m
+        Next j
+        ' At the end of the file s is Nothing, so the search stops and the Split below throws.
+L323:   s = objReader.ReadLine()
+        If s <> "＊＊ 温度の出力 ＊＊" And s IsNot Nothing Then GoTo L323
+
+        s = objReader.ReadLine()
+        For i = 1 To FlowTh3DCom.Npoint
+            s = objReader.ReadLine()
+            data = s.Split(",")
+            ' Temperature is column 2. Rows are taken in node order 1..Npoint.
+            Temp(i) = CSng(data(2))
+        Next i
         End Using
 
 
@@ -98,7 +98,7 @@ L323:       s = objReader.ReadLine()
         Catch
             msg = msg & "結果データファイルが開けません！"
             MsgBox(msg, MsgBoxStyle.OkOnly, "オープンエラー")
-            Return
+                Return
         End Try
 
         ' ReDim only on first use. Later calls reuse the existing arrays, which must already span
@@ -116,14 +116,14 @@ L323:       s = objReader.ReadLine()
         Label5.Visible = True
 
         Try
-            Call FlowTh3DCom.CfileIn1U(Fy2)
+        Call FlowTh3DCom.CfileIn1U(Fy2)
 
-            Dim MERR As Integer
-            Call FlowTh3DCom.FlowSet(MERR)
+        Dim MERR As Integer
+        Call FlowTh3DCom.FlowSet(MERR)
 
-            ' CfileInput2U reads Mstat, Ntime, MFlow, NpointF and Npoint, so it must run after the two
-            ' calls above.
-            Call CfileInput2U(Fy2)
+        ' CfileInput2U reads Mstat, Ntime, MFlow, NpointF and Npoint, so it must run after the two
+        ' calls above.
+        Call CfileInput2U(Fy2)
         Catch
             ' A file that is not this model's result keeps the initial values as they were.
             FlowTh3DCom.InitDataV = InitV : FlowTh3DCom.InitDataT = InitT

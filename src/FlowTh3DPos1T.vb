@@ -8,56 +8,56 @@ Public Class FlowTh3DPos1T
         Dim stemp() As String
         Ascii = ""
         Using r1 As New System.IO.StreamReader(fxx)
-            '読込ループ
-            Ascii = r1.ReadLine              '身出し読込み 3DFlow.poh 
-            Ascii = r1.ReadLine              '身出し読込み
-            Ascii = r1.ReadLine              '身出し読込み
-            Ascii = r1.ReadLine              '身出し読込み
-            stemp = Ascii.Split(",") '定常（=0)、非定常(=1)
-            Mstat = CInt(stemp(1))
-            kstep = 0
-            If Mstat = 0 Then
-tem1:           Ascii = r1.ReadLine
-                If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem1
-                Call TempDataU(kstep, temp1, temp2, r1)
-                ProgressBar1.Value = 100
-            Else
-                ' The second field is the cut-off time and the fourth is the number of output time
-                ' meshes.
-                Ascii = r1.ReadLine
-                stemp = Ascii.Split(",")
-                TimeMax = CSng(stemp(1))
-                Ntime = CInt(stemp(3))
-                ' Each pass only skips ahead to the next step header. The data lines in between are
-                ' passed over by the next header search.
-                For kstep = 0 To Ntime          ' Fp 節点情報(温度)
-tem2:               Ascii = r1.ReadLine
-                    If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem2
-                    ' Progress is the share of time steps passed. With Ntime=9 and kstep=4 it is
-                    ' 100*5/10 = 50, and it reaches 100 at kstep=Ntime.
-                    ProgressBar1.Value = 100 * (1 + kstep) / (Ntime + 1)
-                    Windows.Forms.Application.DoEvents()
-                Next kstep
+        '読込ループ
+        Ascii = r1.ReadLine              '身出し読込み 3DFlow.poh 
+        Ascii = r1.ReadLine              '身出し読込み
+        Ascii = r1.ReadLine              '身出し読込み
+        Ascii = r1.ReadLine              '身出し読込み
+        stemp = Ascii.Split(",") '定常（=0)、非定常(=1)
+        Mstat = CInt(stemp(1))
+        kstep = 0
+        If Mstat = 0 Then
+tem1:       Ascii = r1.ReadLine
+            If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem1
+            Call TempDataU(kstep, temp1, temp2, r1)
+            ProgressBar1.Value = 100
+        Else
+            ' The second field is the cut-off time and the fourth is the number of output time
+            ' meshes.
+            Ascii = r1.ReadLine
+            stemp = Ascii.Split(",")
+            TimeMax = CSng(stemp(1))
+            Ntime = CInt(stemp(3))
+            ' Each pass only skips ahead to the next step header. The data lines in between are
+            ' passed over by the next header search.
+            For kstep = 0 To Ntime          ' Fp 節点情報(温度)
+tem2:           Ascii = r1.ReadLine
+                If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem2
+                ' Progress is the share of time steps passed. With Ntime=9 and kstep=4 it is
+                ' 100*5/10 = 50, and it reaches 100 at kstep=Ntime.
+                ProgressBar1.Value = 100 * (1 + kstep) / (Ntime + 1)
+                Windows.Forms.Application.DoEvents()
+            Next kstep
 
+        End If
+tem3:   Ascii = r1.ReadLine
+        If Ascii <> "＜最低・最高温度データ＞" And Ascii IsNot Nothing Then GoTo tem3
+        Ascii = r1.ReadLine 'コメント
+        ' Res holds the comment line and the min/max lines joined by Cr, which Button3 shows as
+        ' is.
+        Res = Ascii
+        ' temp1 and temp2 are always taken from this summary block, in both the steady and
+        ' unsteady cases.
+        For i = 1 To 2
+            Ascii = r1.ReadLine '最低温度（i=１）、最高温度（i=2）
+            Res = Res + Cr + Ascii
+            stemp = Ascii.Split(",")
+            If i = 1 Then
+                temp1 = CSng(Val(stemp(1)))
+            Else
+                temp2 = CSng(Val(stemp(1)))
             End If
-tem3:       Ascii = r1.ReadLine
-            If Ascii <> "＜最低・最高温度データ＞" And Ascii IsNot Nothing Then GoTo tem3
-            Ascii = r1.ReadLine 'コメント
-            ' Res holds the comment line and the min/max lines joined by Cr, which Button3 shows as
-            ' is.
-            Res = Ascii
-            ' temp1 and temp2 are always taken from this summary block, in both the steady and
-            ' unsteady cases.
-            For i = 1 To 2
-                Ascii = r1.ReadLine '最低温度（i=１）、最高温度（i=2）
-                Res = Res + Cr + Ascii
-                stemp = Ascii.Split(",")
-                If i = 1 Then
-                    temp1 = CSng(Val(stemp(1)))
-                Else
-                    temp2 = CSng(Val(stemp(1)))
-                End If
-            Next i
+        Next i
         End Using
     End Sub
     '

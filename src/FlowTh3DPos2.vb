@@ -9,49 +9,49 @@ Public Class FlowTh3DPos2
 
         Using fp As New StreamReader(fxx)
 
-            '計算種類、次元数、計算パラメータ
-            Dim x00() As String
-            Do
-                cc = fp.ReadLine
-                x00 = Split(cc, ",")
-            Loop Until x00(0) = "解析種類（0:定常、1:非定常）" Or cc Is Nothing
-            Mstat = CInt(x00(1))
-            If (Mstat > 0) Then
-                cc = fp.ReadLine
-                x00 = Split(cc, ",")
-                TimeMax = CSng(x00(1))
-                Ntime = CInt(x00(3))
-            End If
-            If (Mstat = 0) Then
-                k1 = 1
-                k2 = 1
+        '計算種類、次元数、計算パラメータ
+        Dim x00() As String
+        Do
+            cc = fp.ReadLine
+            x00 = Split(cc, ",")
+        Loop Until x00(0) = "解析種類（0:定常、1:非定常）" Or cc Is Nothing
+        Mstat = CInt(x00(1))
+        If (Mstat > 0) Then
+            cc = fp.ReadLine
+            x00 = Split(cc, ",")
+            TimeMax = CSng(x00(1))
+            Ntime = CInt(x00(3))
+        End If
+        If (Mstat = 0) Then
+            k1 = 1
+            k2 = 1
+        Else
+            If (Kvalue < 3) Then
+                k1 = 0
             Else
-                If (Kvalue < 3) Then
-                    k1 = 0
-                Else
-                    k1 = 1
-                End If
-                k2 = Ntime
+                k1 = 1
             End If
-            i1 = 0
-            ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
-            ' and 100 after the last.
-            fp2 = CSng(k2 - k1 + 1)
-            For n = k1 To k2
-                For fd = 1 To MFlow
-                    Do
-                        cc = fp.ReadLine
-                    Loop Until cc = "＊＊ 速度・圧力の出力 ＊＊" Or cc Is Nothing
+            k2 = Ntime
+        End If
+        i1 = 0
+        ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
+        ' and 100 after the last.
+        fp2 = CSng(k2 - k1 + 1)
+        For n = k1 To k2
+            For fd = 1 To MFlow
+                Do
                     cc = fp.ReadLine
-                    ' i1 is shared across every time step and flow block, so z1 and z2 hold the range
-                    ' over all steps read, not only the selected Ktime.
-                    Call VarDataU(i1, fd, z1, z2, fp)
-                Next fd
-                'プログレスバーへの出力
-                ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / fp2)
-                ' The file is read on the UI thread, so this lets the progress bar repaint.
-                Application.DoEvents()
-            Next n
+                Loop Until cc = "＊＊ 速度・圧力の出力 ＊＊" Or cc Is Nothing
+                cc = fp.ReadLine
+                ' i1 is shared across every time step and flow block, so z1 and z2 hold the range
+                ' over all steps read, not only the selected Ktime.
+                Call VarDataU(i1, fd, z1, z2, fp)
+            Next fd
+            'プログレスバーへの出力
+            ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / fp2)
+            ' The file is read on the UI thread, so this lets the progress bar repaint.
+            Application.DoEvents()
+        Next n
         End Using
     End Sub
 

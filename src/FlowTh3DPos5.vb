@@ -12,37 +12,37 @@ Public Class FlowTh3DPos5
         Dim VecMax As Single
         Ntime1 = Ntime + 1
         Using F_inp
-            Do
-                If F_inp.EndOfStream Then MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー") : Exit Do
-                Data = F_inp.ReadLine().Split(",")
-                If Data(0) = "＜時間メッシュ番号、時間＞" Then
-                    Kstep = CInt(Data(1))
-                    ' Two header lines follow each step marker before the Npoint data rows.
-                    F_inp.ReadLine()
-                    F_inp.ReadLine()
-                    For kp = 1 To Npoint
-                        ' Tfp holds three values per point, so point kp fills Tfp(3*kp-2) to
-                        ' Tfp(3*kp); point 2 uses Tfp(4), Tfp(5), Tfp(6).
-                        ii = 3 * kp - 2
-                        Dat2 = F_inp.ReadLine().Split(",")
-                        Tfp(ii) = CSng(Dat2(1))
-                        Tfp(ii + 1) = CSng(Dat2(2))
-                        Tfp(ii + 2) = CSng(Dat2(3))
-                    Next kp
-                    VecMaxCalc(KE1, KE2, VecMax)
-                    ' Steps run 0 to Ntime, so this gives a percentage; with Ntime = 9 and Kstep = 4
-                    ' it is 100 * 5 / 10 = 50, and the last step gives 100.
-                    Fraction = 100 * (Kstep + 1.0) / Ntime1
-                    ProgressBar1.Value = Fraction
-                    ' Lets the progress bar repaint while the loop runs.
-                    System.Windows.Forms.Application.DoEvents()
-                    ' VecMaxb keeps the largest magnitude over all steps read and is not reset here.
-                    If VecMax > VecMaxb Then VecMaxb = VecMax
-                    ' Reading stops at the block for step Ntime, or with a message at the end of a
-                    ' file that lacks it.
-                    If Kstep = Ntime Then Exit Do
-                End If
-            Loop
+        Do
+            If F_inp.EndOfStream Then MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー") : Exit Do
+            Data = F_inp.ReadLine().Split(",")
+            If Data(0) = "＜時間メッシュ番号、時間＞" Then
+                Kstep = CInt(Data(1))
+                ' Two header lines follow each step marker before the Npoint data rows.
+                F_inp.ReadLine()
+                F_inp.ReadLine()
+                For kp = 1 To Npoint
+                    ' Tfp holds three values per point, so point kp fills Tfp(3*kp-2) to
+                    ' Tfp(3*kp); point 2 uses Tfp(4), Tfp(5), Tfp(6).
+                    ii = 3 * kp - 2
+                    Dat2 = F_inp.ReadLine().Split(",")
+                    Tfp(ii) = CSng(Dat2(1))
+                    Tfp(ii + 1) = CSng(Dat2(2))
+                    Tfp(ii + 2) = CSng(Dat2(3))
+                Next kp
+                VecMaxCalc(KE1, KE2, VecMax)
+                ' Steps run 0 to Ntime, so this gives a percentage; with Ntime = 9 and Kstep = 4
+                ' it is 100 * 5 / 10 = 50, and the last step gives 100.
+                Fraction = 100 * (Kstep + 1.0) / Ntime1
+                ProgressBar1.Value = Fraction
+                ' Lets the progress bar repaint while the loop runs.
+                System.Windows.Forms.Application.DoEvents()
+                ' VecMaxb keeps the largest magnitude over all steps read and is not reset here.
+                If VecMax > VecMaxb Then VecMaxb = VecMax
+                ' Reading stops at the block for step Ntime, or with a message at the end of a
+                ' file that lacks it.
+                If Kstep = Ntime Then Exit Do
+            End If
+        Loop
         End Using
 
     End Sub

@@ -27,55 +27,55 @@ Public Class FlowTh3DPos6
         Dim fin As StreamReader
         fin = New StreamReader(fxx)
         Using fin
-            Dim bufd() As String
+        Dim bufd() As String
 
-            If Mstat = 0 Then
-                For kd = 1 To MFlow
+        If Mstat = 0 Then
+            For kd = 1 To MFlow
 ' Lines are skipped until the next flow-path header, so rows between blocks are ignored.
-TagC:               bufd = fin.ReadLine.Split(",")
-                    If bufd(0) <> "流路番号" Then GoTo TagC
+TagC:           bufd = fin.ReadLine.Split(",")
+                If bufd(0) <> "流路番号" Then GoTo TagC
 
-                    fin.ReadLine() ' 節点番号
-                    fin.ReadLine() ' 温度
-                    fin.ReadLine() ' 流速
+                fin.ReadLine() ' 節点番号
+                fin.ReadLine() ' 温度
+                fin.ReadLine() ' 流速
 
-                    For kp = 1 To NpointF(kd)
-                        ' NumTransRP maps node kp of flow path kd to a global node, whose components
-                        ' go to Tfp(3k3-2) to Tfp(3k3). Node 4, for example, fills 10 to 12.
-                        k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
+                For kp = 1 To NpointF(kd)
+                    ' NumTransRP maps node kp of flow path kd to a global node, whose components
+                    ' go to Tfp(3k3-2) to Tfp(3k3). Node 4, for example, fills 10 to 12.
+                    k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
 
-                        bufd = fin.ReadLine().Split(",")
-                        Tfp(k1) = CType(bufd(1), Single)
-                        Tfp(k1 + 1) = CType(bufd(2), Single)
-                        Tfp(k1 + 2) = CType(bufd(3), Single)
-                    Next kp
-                Next kd
-            Else
+                    bufd = fin.ReadLine().Split(",")
+                    Tfp(k1) = CType(bufd(1), Single)
+                    Tfp(k1 + 1) = CType(bufd(2), Single)
+                    Tfp(k1 + 2) = CType(bufd(3), Single)
+                Next kp
+            Next kd
+        Else
 
-TagNoUse:       bufd = fin.ReadLine.Split(",")
-                If bufd(0) <> "＜時間メッシュ番号、時間＞" Then GoTo TagNoUse
-                ' Blocks for other time steps are skipped.
-                If CInt(bufd(1)) <> kset Then GoTo TagNoUse
+TagNoUse:   bufd = fin.ReadLine.Split(",")
+            If bufd(0) <> "＜時間メッシュ番号、時間＞" Then GoTo TagNoUse
+            ' Blocks for other time steps are skipped.
+            If CInt(bufd(1)) <> kset Then GoTo TagNoUse
 
-                For kd = 1 To MFlow    ' 流路ループ
-TagD:               bufd = fin.ReadLine.Split(",")
-                    If bufd(0) <> "流路番号" Then GoTo TagD
+            For kd = 1 To MFlow    ' 流路ループ
+TagD:           bufd = fin.ReadLine.Split(",")
+                If bufd(0) <> "流路番号" Then GoTo TagD
 
-                    ' In a time-step block only two header lines follow the flow-path line, not three
-                    ' as in the single set.
-                    fin.ReadLine() ' 節点番号
-                    fin.ReadLine() ' 温度
+                ' In a time-step block only two header lines follow the flow-path line, not three
+                ' as in the single set.
+                fin.ReadLine() ' 節点番号
+                fin.ReadLine() ' 温度
 
-                    For kp = 1 To NpointF(kd)   ' 節点ループ
-                        k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
+                For kp = 1 To NpointF(kd)   ' 節点ループ
+                    k3 = NumTransRP(kd, kp) : k1 = 3 * k3 - 2
 
-                        bufd = fin.ReadLine().Split(",")
-                        Tfp(k1) = CType(bufd(1), Single)
-                        Tfp(k1 + 1) = CType(bufd(2), Single)
-                        Tfp(k1 + 2) = CType(bufd(3), Single)
-                    Next kp
-                Next kd
-            End If
+                    bufd = fin.ReadLine().Split(",")
+                    Tfp(k1) = CType(bufd(1), Single)
+                    Tfp(k1 + 1) = CType(bufd(2), Single)
+                    Tfp(k1 + 2) = CType(bufd(3), Single)
+                Next kp
+            Next kd
+        End If
 
         End Using
 
