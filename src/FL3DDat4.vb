@@ -28,7 +28,7 @@ Public Class FL3DDat4
         Dim Velo(FlowTh3DCom.Npoint, 4) As Single
         Dim Temp(FlowTh3DCom.Npoint) As Single
 
-        Dim objReader As System.IO.StreamReader = New System.IO.StreamReader(fxx)
+        Using objReader As System.IO.StreamReader = New System.IO.StreamReader(fxx)
         '      ----- 時刻\番目の初期値を持つ場合 -----
         If FlowTh3DCom.Mstat > 0 Then
             Mstat1 = FlowTh3DCom.Ntime
@@ -60,8 +60,9 @@ L320:       s = objReader.ReadLine()
                 Next n
             Next m
         Next j
+        ' At the end of the file s is Nothing, so the search stops and the Split below throws.
 L323:   s = objReader.ReadLine()
-        If s <> "＊＊ 温度の出力 ＊＊" Then GoTo L323
+        If s <> "＊＊ 温度の出力 ＊＊" And s IsNot Nothing Then GoTo L323
 
         s = objReader.ReadLine()
         For i = 1 To FlowTh3DCom.Npoint
@@ -70,7 +71,7 @@ L323:   s = objReader.ReadLine()
             ' Temperature is column 2. Rows are taken in node order 1..Npoint.
             Temp(i) = CSng(data(2))
         Next i
-        objReader.Close()
+        End Using
 
 
         ' Vinit and TempInit are only written after the whole file has parsed. A parse error
@@ -87,6 +88,7 @@ L323:   s = objReader.ReadLine()
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         Dim msg As String
+        Dim InitV As Integer = FlowTh3DCom.InitDataV, InitT As Integer = FlowTh3DCom.InitDataT
 
         msg = ""
         Fy2 = TextBox2.Text
@@ -96,7 +98,7 @@ L323:   s = objReader.ReadLine()
         Catch
             msg = msg & "結果データファイルが開けません！"
             MsgBox(msg, MsgBoxStyle.OkOnly, "オープンエラー")
-            Return
+                Return
         End Try
 
         ' ReDim only on first use. Later calls reuse the existing arrays, which must already span
@@ -113,6 +115,7 @@ L323:   s = objReader.ReadLine()
 
         Label5.Visible = True
 
+        Try
         Call FlowTh3DCom.CfileIn1U(Fy2)
 
         Dim MERR As Integer
@@ -121,6 +124,13 @@ L323:   s = objReader.ReadLine()
         ' CfileInput2U reads Mstat, Ntime, MFlow, NpointF and Npoint, so it must run after the two
         ' calls above.
         Call CfileInput2U(Fy2)
+        Catch
+            ' A file that is not this model's result keeps the initial values as they were.
+            FlowTh3DCom.InitDataV = InitV : FlowTh3DCom.InitDataT = InitT
+            Label5.Visible = False
+            MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー")
+            Return
+        End Try
 
 
         FlowTh3DCom.KdataChange = 1

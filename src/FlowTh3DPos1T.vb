@@ -7,7 +7,7 @@ Public Class FlowTh3DPos1T
         Dim Ascii As String, i, kstep As Integer
         Dim stemp() As String
         Ascii = ""
-        Dim r1 As New System.IO.StreamReader(fxx)
+        Using r1 As New System.IO.StreamReader(fxx)
         '読込ループ
         Ascii = r1.ReadLine              '身出し読込み 3DFlow.poh 
         Ascii = r1.ReadLine              '身出し読込み
@@ -18,7 +18,7 @@ Public Class FlowTh3DPos1T
         kstep = 0
         If Mstat = 0 Then
 tem1:       Ascii = r1.ReadLine
-            If Ascii <> "＜節点番号、流路番号、温度＞" Then GoTo tem1
+            If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem1
             Call TempDataU(kstep, temp1, temp2, r1)
             ProgressBar1.Value = 100
         Else
@@ -32,7 +32,7 @@ tem1:       Ascii = r1.ReadLine
             ' passed over by the next header search.
             For kstep = 0 To Ntime          ' Fp 節点情報(温度)
 tem2:           Ascii = r1.ReadLine
-                If Ascii <> "＜節点番号、流路番号、温度＞" Then GoTo tem2
+                If Ascii <> "＜節点番号、流路番号、温度＞" And Ascii IsNot Nothing Then GoTo tem2
                 ' Progress is the share of time steps passed. With Ntime=9 and kstep=4 it is
                 ' 100*5/10 = 50, and it reaches 100 at kstep=Ntime.
                 ProgressBar1.Value = 100 * (1 + kstep) / (Ntime + 1)
@@ -41,7 +41,7 @@ tem2:           Ascii = r1.ReadLine
 
         End If
 tem3:   Ascii = r1.ReadLine
-        If Ascii <> "＜最低・最高温度データ＞" Then GoTo tem3
+        If Ascii <> "＜最低・最高温度データ＞" And Ascii IsNot Nothing Then GoTo tem3
         Ascii = r1.ReadLine 'コメント
         ' Res holds the comment line and the min/max lines joined by Cr, which Button3 shows as
         ' is.
@@ -58,7 +58,7 @@ tem3:   Ascii = r1.ReadLine
                 temp2 = CSng(Val(stemp(1)))
             End If
         Next i
-        r1.Close()
+        End Using
     End Sub
     '
     '  <サブルーチン TempDataU>
@@ -195,7 +195,14 @@ tem3:   Ascii = r1.ReadLine
         Me.Show()
         Dim temperature1, temperature2 As Single
 
-        Call CfileInputU(Fy, temperature1, temperature2)
+        ' A file that ends before a block that is looked for throws in the reads after the search.
+        Try
+            Call CfileInputU(Fy, temperature1, temperature2)
+        Catch
+            MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー")
+            Me.Close()
+            Return
+        End Try
         Label3.Text = "温度範囲は" + Str(temperature1) + "～" + Str(temperature2)
         ' Zeroed so that if both stay zero after Rounding, the raw temperatures are used.
         VdispMin = 0.0# : VdispMax = 0.0# : NDisp = 0 : Ktime = 0

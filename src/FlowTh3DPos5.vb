@@ -11,7 +11,9 @@ Public Class FlowTh3DPos5
         Dim Ntime1 As Single
         Dim VecMax As Single
         Ntime1 = Ntime + 1
+        Using F_inp
         Do
+            If F_inp.EndOfStream Then MsgBox("解析結果ファイルではありません！", MsgBoxStyle.OkOnly, "データエラー") : Exit Do
             Data = F_inp.ReadLine().Split(",")
             If Data(0) = "＜時間メッシュ番号、時間＞" Then
                 Kstep = CInt(Data(1))
@@ -36,12 +38,12 @@ Public Class FlowTh3DPos5
                 System.Windows.Forms.Application.DoEvents()
                 ' VecMaxb keeps the largest magnitude over all steps read and is not reset here.
                 If VecMax > VecMaxb Then VecMaxb = VecMax
-                ' Reading stops only at the block for step Ntime, so the file must contain that
-                ' block.
+                ' Reading stops at the block for step Ntime, or with a message at the end of a
+                ' file that lacks it.
                 If Kstep = Ntime Then Exit Do
             End If
         Loop
-        F_inp.Close()
+        End Using
 
     End Sub
 
