@@ -289,7 +289,7 @@ Partial Module FlowTh3DCom
     ''' </summary>
     Private Sub ElemCalc(ByVal ie As Integer, ByRef vbuf As Single) '要素の体積計算(uses PosGaus,WeightG,...)
         Dim m As Integer, L As Integer, k As Integer, k1 As Integer, k2 As Integer
-        Dim ix As Single, iy As Single, iz As Single, ibt As Single, izt As Single, veloc As Double
+        Dim ix As Single, iy As Single, iz As Single, ibt As Single, izt As Single, dj As Double
         '
         For k = 1 To 20
             k1 = NNelem(ie, k)
@@ -309,10 +309,10 @@ Partial Module FlowTh3DCom
                     L = L + 1
                     iz = PosGaus(k)
                     ShapeFunc(1, ix, iy, iz)
-                    JacobElem(ie, 1, L, veloc) 'これを実行すると 1要素分の VC(28) が求まる　35 us
+                    JacobElem(ie, 1, L, dj) 'これを実行すると 1要素分の VC(28) が求まる　35 us
                     ' With Ngaus 3 the weight products sum to 8, the volume of the reference cube
-                    ' from -1 to 1. A constant veloc of v therefore gives vbuf = 8v.
-                    izt = veloc * WeightG(k1) * WeightG(k2) * WeightG(k)
+                    ' from -1 to 1. A constant dj = v therefore gives vbuf = 8v.
+                    izt = dj * WeightG(k1) * WeightG(k2) * WeightG(k)
                     vbuf = vbuf + izt
                 Next k
             Next k2
@@ -713,13 +713,13 @@ Partial Module FlowTh3DCom
     ''' Returns the Memory "Available KBytes" performance counter, in kilobytes.
     ''' </summary>
     Public Function FreeMemoryGet() As Single 'メモリ空き容量のチェック関数
-        Dim cpuUsage As New System.Diagnostics.PerformanceCounter()
-        cpuUsage.CategoryName = "Memory"
-        cpuUsage.CounterName = "Available KBytes"
+        Dim memCounter As New System.Diagnostics.PerformanceCounter()
+        memCounter.CategoryName = "Memory"
+        memCounter.CounterName = "Available KBytes"
         Dim u As Single
-        u = cpuUsage.NextValue
+        u = memCounter.NextValue
         If u = 0 Then u = My.Computer.Info.AvailablePhysicalMemory / 1024
-        cpuUsage.Dispose()
+        memCounter.Dispose()
         Return u
     End Function
     ''' <summary>

@@ -150,13 +150,13 @@ Partial Module FlowTh3DCom
                            ByRef xsbuf() As Single, ByRef ysbuf() As Single)
         '-Calculate screen position of display element-
         Dim i, iD, jb, l() As Integer
-        Dim kfb As Integer = 20
+        Dim kpnt As Integer = 20
         Dim scp As Single
         ReDim l(Npoint)
 
         For i = k1 To k2
             If (KdrawElem(i) <= 0) Then Continue For
-            For jb = 1 To kfb
+            For jb = 1 To kpnt
                 iD = NNelem(i, jb)
                 ' A node shared by several elements is projected once; l marks the nodes already
                 ' done.
@@ -179,7 +179,7 @@ Partial Module FlowTh3DCom
     Public Sub PlaneCutElem()
         Dim i, iD, jb As Integer
         Dim cut, w As Single
-        Dim kfb As Integer = 20
+        Dim kpnt As Integer = 20
 
         ' VE3DCut(2) moves the cut toward the cut-away side. Example: VE3DCut = (5, 0.5) with
         ' KE3DCut(2) > 0 gives a cut of 4.5, so any element with an X below 4.5 is hidden.
@@ -192,7 +192,7 @@ Partial Module FlowTh3DCom
         For i = 1 To Nelem
             If (KdrawElem(i) <= 0) Then Continue For
             jb = 0
-            For iD = 1 To kfb
+            For iD = 1 To kpnt
                 Select Case KE3DCut(1)
                     Case 1
                         w = Xdata(NNelem(i, iD))  'X-coordinate
@@ -229,7 +229,7 @@ Partial Module FlowTh3DCom
     Public Sub PointSearch(ByRef nd As Integer)
         Dim l, i1, i, iDelem, ne As Integer
         Dim w As Single
-        Dim kfb As Integer = 8
+        Dim kpnt As Integer = 8
         ' ReDim without Preserve also clears KinnerLine.
         ReDim KinnerLine(12 * Nelem)
 
@@ -245,7 +245,7 @@ Partial Module FlowTh3DCom
             SurfaceSet(iDelem, ne, KsurfPoint)
 
             '-Point search-
-            For i = 1 To kfb
+            For i = 1 To kpnt
                 i1 = KsurfPoint(i)
                 '-Already appear?-
                 If (KAppPoint(i1) = 0) Then

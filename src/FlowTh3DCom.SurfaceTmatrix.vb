@@ -412,8 +412,8 @@ JumpTimSet:
     Public Sub TmatrixCalA(ByVal xs As Single, ByVal ys As Single,
                            ByVal zs As Single, ByVal xr As Single,
                            ByVal yr As Single, ByVal zr As Single)
-        Dim from As Single
-        Dim to_Renamed As Single
+        Dim rdeg As Single
+        Dim sbuf As Single
         Dim dbuf As Single
         Dim tr1(4, 4) As Single
         Dim tr2(4, 4) As Single
@@ -425,11 +425,11 @@ JumpTimSet:
         '
         ReDim TransMat(4, 4)
         ' Degrees to radians; 90 becomes about 1.5708.
-        from = 0.017453294F
+        rdeg = 0.017453294F
         ' ******************** 回転角計算
-        xr = xr * from
-        yr = yr * from
-        zr = zr * from
+        xr = xr * rdeg
+        yr = yr * rdeg
+        zr = zr * rdeg
         '
         For i = 1 To 4
             tr1(i, i) = 1.0#
@@ -438,27 +438,27 @@ JumpTimSet:
         tr1(2, 4) = ys
         tr1(3, 4) = zs
         dbuf = CType(Math.Cos(xr), Single)
-        to_Renamed = CType(Math.Sin(xr), Single)
+        sbuf = CType(Math.Sin(xr), Single)
         '
         ' ******************** 座標変換マトリックス
         tr2(1, 1) = 1.0# : tr2(1, 2) = 0.0# : tr2(1, 3) = 0.0# : tr2(1, 4) = 0.0#
-        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = -to_Renamed : tr2(2, 4) = 0.0#
-        tr2(3, 1) = 0.0# : tr2(3, 2) = to_Renamed : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
+        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = -sbuf : tr2(2, 4) = 0.0#
+        tr2(3, 1) = 0.0# : tr2(3, 2) = sbuf : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
         tr2(4, 1) = 0.0# : tr2(4, 2) = 0.0# : tr2(4, 3) = 0.0# : tr2(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(yr), Single)
-        to_Renamed = CType(Math.Sin(yr), Single)
-        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = to_Renamed : tr3(1, 4) = 0.0#
+        sbuf = CType(Math.Sin(yr), Single)
+        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = sbuf : tr3(1, 4) = 0.0#
         tr3(2, 1) = 0.0# : tr3(2, 2) = 1.0# : tr3(2, 3) = 0.0# : tr3(2, 4) = 0.0#
-        tr3(3, 1) = -to_Renamed : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
+        tr3(3, 1) = -sbuf : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
         tr3(4, 1) = 0.0# : tr3(4, 2) = 0.0# : tr3(4, 3) = 0.0# : tr3(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(zr), Single)
-        to_Renamed = CType(Math.Sin(zr), Single)
-        tr4(1, 1) = dbuf : tr4(1, 2) = -to_Renamed : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
-        tr4(2, 1) = to_Renamed : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
+        sbuf = CType(Math.Sin(zr), Single)
+        tr4(1, 1) = dbuf : tr4(1, 2) = -sbuf : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
+        tr4(2, 1) = sbuf : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
         tr4(3, 1) = 0.0# : tr4(3, 2) = 0.0# : tr4(3, 3) = 1.0# : tr4(3, 4) = 0.0#
         tr4(4, 1) = 0.0# : tr4(4, 2) = 0.0# : tr4(4, 3) = 0.0# : tr4(4, 4) = 1.0#
         '
@@ -499,8 +499,8 @@ JumpTimSet:
     ''' </summary>
     Public Sub TmatrixCalD(ByVal xr As Single, ByVal yr As Single,
                            ByVal zr As Single, ByRef trbuf(,) As Single)
-        Dim from As Single
-        Dim to_Renamed As Single
+        Dim rdeg As Single
+        Dim sbuf As Single
         Dim dbuf As Single
         Dim tr1(4, 4) As Single
         Dim tr2(4, 4) As Single
@@ -510,38 +510,38 @@ JumpTimSet:
         Dim j As Integer
         Dim k As Integer
         '
-        from = 0.017453294F
+        rdeg = 0.017453294F
         ' ******************** 回転角計算
-        xr = xr * from
-        yr = yr * from
-        zr = zr * from
+        xr = xr * rdeg
+        yr = yr * rdeg
+        zr = zr * rdeg
         '
         For i = 1 To 4
             tr1(i, i) = 1.0#
         Next
         '
         dbuf = CType(Math.Cos(xr), Single)
-        to_Renamed = CType(Math.Sin(xr), Single)
+        sbuf = CType(Math.Sin(xr), Single)
         '
         ' ******************** 座標変換マトリックス
         tr2(1, 1) = 1.0# : tr2(1, 2) = 0.0# : tr2(1, 3) = 0.0# : tr2(1, 4) = 0.0#
-        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = -to_Renamed : tr2(2, 4) = 0.0#
-        tr2(3, 1) = 0.0# : tr2(3, 2) = to_Renamed : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
+        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = -sbuf : tr2(2, 4) = 0.0#
+        tr2(3, 1) = 0.0# : tr2(3, 2) = sbuf : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
         tr2(4, 1) = 0.0# : tr2(4, 2) = 0.0# : tr2(4, 3) = 0.0# : tr2(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(yr), Single)
-        to_Renamed = CType(Math.Sin(yr), Single)
-        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = to_Renamed : tr3(1, 4) = 0.0#
+        sbuf = CType(Math.Sin(yr), Single)
+        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = sbuf : tr3(1, 4) = 0.0#
         tr3(2, 1) = 0.0# : tr3(2, 2) = 1.0# : tr3(2, 3) = 0.0# : tr3(2, 4) = 0.0#
-        tr3(3, 1) = -to_Renamed : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
+        tr3(3, 1) = -sbuf : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
         tr3(4, 1) = 0.0# : tr3(4, 2) = 0.0# : tr3(4, 3) = 0.0# : tr3(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(zr), Single)
-        to_Renamed = CType(Math.Sin(zr), Single)
-        tr4(1, 1) = dbuf : tr4(1, 2) = -to_Renamed : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
-        tr4(2, 1) = to_Renamed : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
+        sbuf = CType(Math.Sin(zr), Single)
+        tr4(1, 1) = dbuf : tr4(1, 2) = -sbuf : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
+        tr4(2, 1) = sbuf : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
         tr4(3, 1) = 0.0# : tr4(3, 2) = 0.0# : tr4(3, 3) = 1.0# : tr4(3, 4) = 0.0#
         tr4(4, 1) = 0.0# : tr4(4, 2) = 0.0# : tr4(4, 3) = 0.0# : tr4(4, 4) = 1.0#
         '
@@ -583,8 +583,8 @@ JumpTimSet:
     ''' </summary>
     Public Sub TmatrixCalE(ByVal xr As Single, ByVal yr As Single,
                            ByVal zr As Single, ByRef trbuf(,) As Single)
-        Dim from As Single
-        Dim to_Renamed As Single
+        Dim rdeg As Single
+        Dim sbuf As Single
         Dim dbuf As Single
         Dim tr1(4, 4) As Single
         Dim tr2(4, 4) As Single
@@ -594,38 +594,38 @@ JumpTimSet:
         Dim j As Integer
         Dim k As Integer
         '
-        from = 0.017453294F
+        rdeg = 0.017453294F
         ' ******************** 回転角計算(ISO-MATRIX)
-        xr = xr * from
-        yr = yr * from
-        zr = zr * from
+        xr = xr * rdeg
+        yr = yr * rdeg
+        zr = zr * rdeg
         '
         For i = 1 To 4
             tr1(i, i) = 1.0#
         Next
         '
         dbuf = CType(Math.Cos(xr), Single)
-        to_Renamed = CType(Math.Sin(xr), Single)
+        sbuf = CType(Math.Sin(xr), Single)
         '
         ' ******************** 座標変換マトリックス
         tr2(1, 1) = 1.0# : tr2(1, 2) = 0.0# : tr2(1, 3) = 0.0# : tr2(1, 4) = 0.0#
-        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = to_Renamed : tr2(2, 4) = 0.0#
-        tr2(3, 1) = 0.0# : tr2(3, 2) = -to_Renamed : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
+        tr2(2, 1) = 0.0# : tr2(2, 2) = dbuf : tr2(2, 3) = sbuf : tr2(2, 4) = 0.0#
+        tr2(3, 1) = 0.0# : tr2(3, 2) = -sbuf : tr2(3, 3) = dbuf : tr2(3, 4) = 0.0#
         tr2(4, 1) = 0.0# : tr2(4, 2) = 0.0# : tr2(4, 3) = 0.0# : tr2(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(yr), Single)
-        to_Renamed = CType(Math.Sin(yr), Single)
-        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = -to_Renamed : tr3(1, 4) = 0.0#
+        sbuf = CType(Math.Sin(yr), Single)
+        tr3(1, 1) = dbuf : tr3(1, 2) = 0.0# : tr3(1, 3) = -sbuf : tr3(1, 4) = 0.0#
         tr3(2, 1) = 0.0# : tr3(2, 2) = 1.0# : tr3(2, 3) = 0.0# : tr3(2, 4) = 0.0#
-        tr3(3, 1) = to_Renamed : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
+        tr3(3, 1) = sbuf : tr3(3, 2) = 0.0# : tr3(3, 3) = dbuf : tr3(3, 4) = 0.0#
         tr3(4, 1) = 0.0# : tr3(4, 2) = 0.0# : tr3(4, 3) = 0.0# : tr3(4, 4) = 1.0#
         '
         ' ******************** 座標変換マトリックス
         dbuf = CType(Math.Cos(zr), Single)
-        to_Renamed = CType(Math.Sin(zr), Single)
-        tr4(1, 1) = dbuf : tr4(1, 2) = to_Renamed : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
-        tr4(2, 1) = -to_Renamed : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
+        sbuf = CType(Math.Sin(zr), Single)
+        tr4(1, 1) = dbuf : tr4(1, 2) = sbuf : tr4(1, 3) = 0.0# : tr4(1, 4) = 0.0#
+        tr4(2, 1) = -sbuf : tr4(2, 2) = dbuf : tr4(2, 3) = 0.0# : tr4(2, 4) = 0.0#
         tr4(3, 1) = 0.0# : tr4(3, 2) = 0.0# : tr4(3, 3) = 1.0# : tr4(3, 4) = 0.0#
         tr4(4, 1) = 0.0# : tr4(4, 2) = 0.0# : tr4(4, 3) = 0.0# : tr4(4, 4) = 1.0#
         '
@@ -667,12 +667,12 @@ JumpTimSet:
     Public Sub TmpFileIn()
         Dim FilePath As String = String.Concat(DirOpen, "\FlowTherm3D.tmp")
         Try
-            Dim Crope1 As New StreamReader(FilePath)
+            Dim objReader As New StreamReader(FilePath)
             '
-            Fm = Crope1.ReadLine
-            Fy = Crope1.ReadLine
+            Fm = objReader.ReadLine
+            Fy = objReader.ReadLine
             '
-            Crope1.Close()
+            objReader.Close()
         Catch ex As Exception
         End Try
     End Sub
@@ -683,12 +683,12 @@ JumpTimSet:
     ''' </summary>
     Public Sub TmpFileOut()
         Dim FilePath As String = String.Concat(DirOpen, "\FlowTherm3D.tmp")
-        Dim Crope1 As New StreamWriter(FilePath)
+        Dim objWriter As New StreamWriter(FilePath)
         '
-        Crope1.WriteLine(Fm)
-        Crope1.WriteLine(Fy)
+        objWriter.WriteLine(Fm)
+        objWriter.WriteLine(Fy)
         '
-        Crope1.Close()
+        objWriter.Close()
     End Sub
 
 End Module
