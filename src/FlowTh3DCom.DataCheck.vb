@@ -738,7 +738,7 @@ Partial Module FlowTh3DCom
         If KdataChange > 0 Then
             a = Fm + "ファイルが変更されていますが、保存なしでよいですか？"
             ix = MsgBox(a, MsgBoxStyle.YesNo, "データ変更の警告")
-            If ix = 6 Then
+            If ix = MsgBoxResult.Yes Then
                 KdataChange = 0
             End If
         End If
