@@ -3,9 +3,6 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 
 Partial Module FlowTh3DCom
-    '  -共通データ--
-
-    '  節点データ
     ''' <summary>
     ''' Checks the shared model data and gathers up to 10 messages in s(1..10), with num returning
     ''' the count. At the tenth error it shows them through ErrorDisp(1, ...) and returns at once. A
