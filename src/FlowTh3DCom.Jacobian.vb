@@ -80,9 +80,8 @@ Partial Module FlowTh3DCom
         ' A zero or negative volume shows a badly shaped or wrongly ordered element. End stops the
         ' whole program at once, so callers never see this case return.
         If dj <= 0 Then
-            Dim caption As String = "計算実行エラー"
             msg = "要素" + LTrim(Str(ie)) + "（ガウス点" + LTrim(Str(numg))
-            MsgBox(msg + "）でヤコビアン体積が負か０になりました。", MsgBoxStyle.OkOnly, caption)
+            MsgBox(msg + "）でヤコビアン体積が負か０になりました。", MsgBoxStyle.OkOnly, "計算実行エラー")
             End
         End If
         'ヤコビアンマトリックスの逆マトリックスの計算
