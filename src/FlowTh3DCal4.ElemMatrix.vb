@@ -673,7 +673,7 @@ Partial Public Class FlowTh3DCal4
                 Next j
                 ' Diameter of a sphere with the element's volume, d = (6V/pi)^(1/3). For C0 = 1
                 ' this gives about 1.241.
-                HElem(i) = (6 * C0 / 3.141593F) ^ 0.3333      '要素の「直径」
+                HElem(i) = (6 * C0 / Pai) ^ 0.3333      '要素の「直径」
             End If
         Next i
     End Sub
