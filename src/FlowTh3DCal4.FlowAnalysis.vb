@@ -1,6 +1,3 @@
-Imports System.IO
-
-
 Partial Public Class FlowTh3DCal4
     Inherits System.Windows.Forms.Form
 #Region "全体"
