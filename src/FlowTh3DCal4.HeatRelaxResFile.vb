@@ -497,9 +497,7 @@ Partial Public Class FlowTh3DCal4
 		strcc = "解析種類（0:定常、1:非定常）," + Str(FlowTh3DCom.Mstat)
 		SwK.WriteLine(strcc)
 		If FlowTh3DCom.Mstat > 0 Then
-			Dim b3 As String = "計算打切り時間"
-			Dim b4 As String = "出力時間メッシュ数"
-			strcc = b3 + "," + Str(FlowTh3DCom.TimeMax) + "," + b4 + "," + Str(FlowTh3DCom.Ntime)
+			strcc = "計算打切り時間," + Str(FlowTh3DCom.TimeMax) + ",出力時間メッシュ数," + Str(FlowTh3DCom.Ntime)
 			SwK.WriteLine(strcc)
 			strcc = "計算時間間隔の初期値," + Str(FlowTh3DCom.DtimeInit)
 			SwK.WriteLine(strcc)
@@ -576,9 +574,8 @@ Partial Public Class FlowTh3DCal4
 	Private Sub ResFile3TU(itime As Integer)
 		'--------------------------------------
 		Dim strcc As String
-		Dim T0 As Double
 		Dim Ts1, Tsw As Integer
-		Dim IK, IK1, IK2, N, MF, Nw As Integer
+		Dim IK, IK1, IK2, MF, Nw As Integer
 		Dim T1 As Double
 		Dim Ts2 As Single
 		Dim VarT(4) As Single
@@ -596,13 +593,10 @@ Partial Public Class FlowTh3DCal4
 			strcc = "＜節点番号、速度Ｕ、速度Ｖ、速度Ｗ、圧力＞"
 			SwK.WriteLine(strcc)
 			For IK = 1 To FlowTh3DCom.NpointF(MF)
-				N = IK
 				strcc = Str(FlowTh3DCom.NumTransRP(MF, IK))
-				Nw = FlowTh3DCom.Ndim * (N - 1)
+				Nw = FlowTh3DCom.Ndim * (IK - 1)
 				For IK1 = 1 To 4
-					Dim T2 As Integer = Nw + IK1
-					T0 = FlowTh3DCom.Tff(MF, T2)
-					VarT(IK1) = CSng(T0)
+					VarT(IK1) = CSng(FlowTh3DCom.Tff(MF, Nw + IK1))
 					strcc = strcc + ",  " + Str(VarT(IK1))
 				Next IK1
 				SwK.WriteLine(strcc)
@@ -611,9 +605,7 @@ Partial Public Class FlowTh3DCal4
 				For IK2 = 1 To 4
 					' The peak is chosen by absolute value but stored with its sign, and it is not
 					' reset here, so it carries over all output times.
-					Dim T3 As Single = Abs(VarT(IK2))
-					Dim T4 As Single = Abs(VarMax(MF, IK2))
-					If T3 > T4 Then
+					If Abs(VarT(IK2)) > Abs(VarMax(MF, IK2)) Then
 						VarMax(MF, IK2) = VarT(IK2)
 						KVarMax(MF, IK2) = FlowTh3DCom.NumTransRP(MF, IK)
 						TimeVMax(MF, IK2) = FlowTh3DCom.TimeNew
@@ -663,7 +655,7 @@ Partial Public Class FlowTh3DCal4
 		Dim strcc As String
 		Dim VarName(4) As String
 		Dim Ts1, Tsw As Integer
-		Dim IK, IK1, IK2, MF, N, Nw, N1 As Integer
+		Dim IK, IK1, IK2, MF, Nw As Integer
 		Dim T1 As Single
 		Dim Ts2 As Single
 		Dim VarT(4) As Single
@@ -682,22 +674,17 @@ Partial Public Class FlowTh3DCal4
 			strcc = "＜節点番号、速度Ｕ、速度Ｖ、速度Ｗ、圧力＞"
 			SwK.WriteLine(strcc)
 			For IK = 1 To FlowTh3DCom.NpointF(MF)
-				N = IK
 				strcc = Str(FlowTh3DCom.NumTransRP(MF, IK))
-				Nw = FlowTh3DCom.Ndim * (N - 1)
+				Nw = FlowTh3DCom.Ndim * (IK - 1)
 				For IK1 = 1 To 4
-					N1 = Nw + IK1
-					T1 = CSng(FlowTh3DCom.Tff(MF, N1))
-					VarT(IK1) = T1
+					VarT(IK1) = CSng(FlowTh3DCom.Tff(MF, Nw + IK1))
 					strcc = strcc + ",  " + Str(VarT(IK1))
 				Next IK1
 				SwK.WriteLine(strcc)
 
 				' ***** Max. Velocity and Press. *****
 				For IK2 = 1 To 4
-					Dim T2 As Single = Abs(VarT(IK2))
-					Dim T3 As Single = Abs(VarMax(MF, IK2))
-					If T2 > T3 Then
+					If Abs(VarT(IK2)) > Abs(VarMax(MF, IK2)) Then
 						VarMax(MF, IK2) = VarT(IK2)
 						KVarMax(MF, IK2) = FlowTh3DCom.NumTransRP(MF, IK)
 					End If

@@ -606,7 +606,6 @@ Partial Public Class FlowTh3DCal4
 	Private Sub MatrixCalc(kfb As Integer, ByRef iconv As Integer, ByRef ierror As Integer, ik As Integer, ByRef bb As Double)
 		Dim n As Integer
 		Dim nb As Integer
-		Dim nbx As Integer
 
 		Dim cc As Double
 
@@ -627,8 +626,7 @@ Partial Public Class FlowTh3DCal4
 		'---- 上下流速０の場合に発生することがある不適切な解 -------
 		PressCheck(nb)
 
-		nbx = nb
-		For n = 1 To nbx
+		For n = 1 To nb
 			Tff(kfb, n) = Tf(n)
 		Next n
 
@@ -662,7 +660,6 @@ Partial Public Class FlowTh3DCal4
 	'-------------------------------------------------------------------------------------------------
 	Private Sub MatrixCalcT(kfb As Integer, ByRef ierror As Integer)
 		Dim n As Integer
-		Dim nbx As Integer
 		Dim nb As Integer
 
 		nb = NpointF(kfb) * Ndim
@@ -678,8 +675,7 @@ Partial Public Class FlowTh3DCal4
 		'---- 上下流速０の場合に発生することがある不適切な解 -------
 		PressCheck(nb)
 
-		nbx = nb
-		For n = 1 To nbx
+		For n = 1 To nb
 			Tff(kfb, n) = Tf(n)
 		Next
 
@@ -696,7 +692,6 @@ Partial Public Class FlowTh3DCal4
 		Dim i5 As Double
 		Dim Tx As Double
 		Dim i_Dump As Integer
-		Dim d_Dump As Double
 		Dim x As Double
 		Dim zc As Double
 		Dim Told1 As Double
@@ -742,7 +737,6 @@ Partial Public Class FlowTh3DCal4
 		Dim i5 As Double
 		Dim Tx As Double
 		Dim i_Dump As Integer
-		Dim d_Dump As Double
 		Dim x As Double
 		Dim zc As Double
 		Dim Told1 As Double

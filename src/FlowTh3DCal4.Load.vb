@@ -5,7 +5,7 @@ Partial Public Class FlowTh3DCal4
     ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim StrHH, StrK, StrT As String
-        Dim Np, NLE, Ngadit, Icv, Nconv, Nvel, K1c, K, Kk, N, m, NvelF, Mband, MbandMax1, MbandMax, ntt, Nset As Integer
+        Dim Np, NLE, Ngadit, Icv, Nconv, Nvel, K, Kk, N, m, NvelF, Mband, MbandMax1, MbandMax, ntt, Nset As Integer
         Dim Remain, Fw, Dvel, Kxy, Ts, Dtold, FreeMemory, Nga, sSngTime, RateTA, Time1, Time2, Time3, TsNLE As Single
         Dim Tpo As Double
         Dim SngTime1 As Date
@@ -187,8 +187,7 @@ Partial Public Class FlowTh3DCal4
                 Else
                     ' On convergence, Nga jumps by the iterations left, so the bar reaches 100.
                     ' For example, NKmax 50 and convergence at K 10 give 9 + 41 = 50.
-                    K1c = NKmax - K + 1
-                    Nga = Nga + K1c
+                    Nga = Nga + (NKmax - K + 1)
                 End If
 
                 ProgressBar1.Value = 100 * Nga / sSngTime

@@ -711,7 +711,6 @@ Partial Public Class FlowTh3DCal4
     Private Function TimeLap(ByVal date1 As Date, ByVal date2 As Date) As Single
 
         ' This function calculates the time lap by time1 to time2
-        Dim ans As Single
         Dim it1, it2 As Single
         Dim tday As Single = 0.0#
         ' Differing dates add exactly one day however far apart they are, so the span is counted
@@ -722,8 +721,7 @@ Partial Public Class FlowTh3DCal4
         it2 = tday + 3600 * date2.Hour + 60 * date2.Minute + date2.Second
         it2 = it2 + 0.001 * date2.Millisecond
         ' Example: 23:59:50.000 to 00:00:05.500 on the next day gives 86405.5 - 86390 = 15.5 s.
-        ans = it2 - it1
-        TimeLap = ans
+        TimeLap = it2 - it1
 
     End Function
 End Class
