@@ -26,7 +26,6 @@ Partial Public Class FlowTh3DCal4
 		Dim gg, heatflux, hx As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		For ns1 = 1 To Nflux
 			NumE = KsurfFlux(ns1, 1)
 			ksurf = KsurfFlux(ns1, 2)
@@ -117,7 +116,6 @@ Partial Public Class FlowTh3DCal4
 		Dim hx As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		' This is the undivided form, so Tk rows are global node numbers.
 		For ns1 = 1 To Namb
 			NumE = KsurfAmb(ns1, 1)
@@ -218,7 +216,6 @@ Partial Public Class FlowTh3DCal4
 		Dim alp, alp2, beta, aa, bb, hx, hb As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		For ns1 = 1 To Namb
 			NumE = KsurfAmb(ns1, 1)
 			ksurf = KsurfAmb(ns1, 2)
