@@ -686,18 +686,16 @@ Partial Public Class FlowTh3DCal4
 		System.Windows.Forms.Application.DoEvents()
 		Dim ni As Integer
 		Dim n As Integer
-		Dim i5 As Double
 		Dim Tx As Double
-		Dim i_Dump As Integer
+		Dim ierror As Integer
 		Dim x As Double
 		Dim zc As Double
-		Dim Told1 As Double
 
 		' The choice here rests on Npoint, not on the flow unknown count used in MatrixCalc.
 		If NDmatrix < 2 Or Npoint <= NxF Then
-			TempAnalysis(i_Dump, ik, mbht)
+			TempAnalysis(ierror, ik, mbht)
 		Else
-			TempAnalysisD(i_Dump, ik, mbht)
+			TempAnalysisD(ierror, ik, mbht)
 		End If
 
 		For n = 1 To Npoint
@@ -713,9 +711,7 @@ Partial Public Class FlowTh3DCal4
 				For ni = 1 To Npoint
 					If NumTransF(ni) > 0 Then
 						x = Tf(ni)
-						Told1 = Told(ni)
-						i5 = Toldx(ni)
-						RelaxCalcD(x, Told1, i5)
+						RelaxCalcD(x, Told(ni), Toldx(ni))
 						Tf(ni) = x
 						Tft(ni) = x
 					End If
@@ -731,17 +727,15 @@ Partial Public Class FlowTh3DCal4
 		System.Windows.Forms.Application.DoEvents()
 		Dim ni As Integer
 		Dim n As Integer
-		Dim i5 As Double
 		Dim Tx As Double
-		Dim i_Dump As Integer
+		Dim ierror As Integer
 		Dim x As Double
 		Dim zc As Double
-		Dim Told1 As Double
 
 		If NDmatrix < 2 Or Npoint <= NxF Then
-			TempAnalysisT(i_Dump, mbht)
+			TempAnalysisT(ierror, mbht)
 		Else
-			TempAnalysisDT(i_Dump, mbht)
+			TempAnalysisDT(ierror, mbht)
 		End If
 
 		For n = 1 To Npoint
@@ -757,9 +751,7 @@ Partial Public Class FlowTh3DCal4
 		If Stempold > 0 And zc > Stempold Then
 			For ni = 1 To Npoint
 				x = Tf(ni)
-				Told1 = Told(ni)
-				i5 = Toldx(ni)
-				RelaxCalc(x, Told1, i5)
+				RelaxCalc(x, Told(ni), Toldx(ni))
 				Tf(ni) = x
 				Tft(ni) = x
 			Next
