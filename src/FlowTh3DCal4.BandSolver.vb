@@ -665,15 +665,15 @@ Partial Public Class FlowTh3DCal4
 	Private Sub Store2D(ByVal mh As Integer, ByVal nbase As Integer, ByVal i1 As Integer, ByVal i2 As Integer)
 		Dim k As Integer, m As Integer, n As Integer
 		Dim k1 As Integer, n1 As Integer, i As Integer, j As Integer
-		Dim Npr As Integer, int1 As Integer, int2 As Integer
+		Dim Npr As Integer, nrow1 As Integer, nrow2 As Integer
 		Dim na As Integer = 20
 
-		int1 = nbase + i1
-		int2 = nbase + i2
+		nrow1 = nbase + i1
+		nrow2 = nbase + i2
 
 		For k = 1 To na
 			k1 = NPrefT(k)
-			If int1 <= k1 And k1 <= int2 Then
+			If nrow1 <= k1 And k1 <= nrow2 Then
 				n1 = k1 - nbase
 				For m = 1 To na
 					i = NPrefT(m) + mh - k1
@@ -692,15 +692,15 @@ Partial Public Class FlowTh3DCal4
 		Dim m As Integer, n As Integer, i As Integer, j As Integer
 		Dim k As Integer, n1 As Integer
 		Dim k1 As Integer, nr As Integer
-		Dim Npr As Integer, int1 As Integer, int2 As Integer
+		Dim Npr As Integer, nrow1 As Integer, nrow2 As Integer
 		Dim na As Integer = 20
 
-		int1 = nbase + i1
-		int2 = nbase + i2
+		nrow1 = nbase + i1
+		nrow2 = nbase + i2
 
 		For m = 1 To Nvf
 			n = NPrefer(m)
-			If int1 <= n And n <= int2 Then
+			If nrow1 <= n And n <= nrow2 Then
 				n1 = n - nbase
 				For j = 1 To Nvf
 					k = NPrefer(j)
@@ -718,7 +718,7 @@ Partial Public Class FlowTh3DCal4
 				For n = 1 To 4
 					k = i + n - 1
 					n1 = NPrefer(k)
-					If int1 <= n1 And n1 <= int2 Then
+					If nrow1 <= n1 And n1 <= nrow2 Then
 						Tf(n1) = Tf(n1) + ForceB(m, n)
 					End If
 				Next n
