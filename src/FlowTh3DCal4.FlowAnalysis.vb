@@ -13,14 +13,14 @@ Partial Public Class FlowTh3DCal4
         Dim i, j, k,
             j1, j2, k1, k2, k3, ks, ke, ii As Integer
         Dim l, m, n As Integer
-        Dim Ndimp, TimeCal As String
-        Dim bat As Integer
-        Dim bbb As Double
+        Dim buff, tbuff As String
+        Dim mset As Integer
+        Dim vfix As Double
         Dim Neu, Ntot, kst, kb, ke1, msta, Kcon, ikc As Integer
         Dim Me1, Nst, kc As Integer
         Dim Mband As Integer
         Dim Kstart, Kend, Kend1 As Integer
-        Dim system1 As Integer
+        Dim kv As Integer
 
         ''↓ ============================== グラフ表示準備
         Dim MyGraphics As System.Drawing.Graphics
@@ -33,7 +33,7 @@ Partial Public Class FlowTh3DCal4
         '' ============================== 画面表示
         System.Windows.Forms.Application.DoEvents()
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -138,21 +138,21 @@ Partial Public Class FlowTh3DCal4
                     ' toward the DoEvents interval.
                     If NumMat(ii) <> MatFlow(kfb) Then GoTo 200
 
-                    Ndimp = "要素" & Str(ii) & "   "
+                    buff = "要素" & Str(ii) & "   "
 
-                    system1 = 1
-                    Call TimCal(system1, TimeCal)
-                    Ndimp = Ndimp + TimeCal
+                    kv = 1
+                    Call TimCal(kv, tbuff)
+                    buff = buff + tbuff
 
                     MyGraphics.Clear(Color.White)
-                    MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+                    MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
-                    Call ElemMatrix(kfb, ii, Kcon, ikc, Mband, Nst, ks, ke, bat)
+                    Call ElemMatrix(kfb, ii, Kcon, ikc, Mband, Nst, ks, ke, mset)
 
                     '要素マトリクスの格納
 
-                    If bat > 0 Then
-                        ' Only elements for which ElemMatrix sets bat positive are added to the
+                    If mset > 0 Then
+                        ' Only elements for which ElemMatrix sets mset positive are added to the
                         ' window.
                         StoreD(Mband, Nst, ks, ke)
 
@@ -187,7 +187,7 @@ Partial Public Class FlowTh3DCal4
                         ' Fixed values outside this window's assembled rows are left for the block
                         ' that owns them.
                         If j1 >= Kstart And j1 <= Kend Then
-                            bbb = VfixF(m, k)
+                            vfix = VfixF(m, k)
 
                             For k1 = Nst + 1 To Kend1
                                 ' ks is reused here as the row inside the window; it is set again
@@ -206,7 +206,7 @@ Partial Public Class FlowTh3DCal4
                                             Tk(ks, k2) = 0.0
                                         End If
                                     Next k2
-                                    Tf(k1) = bbb
+                                    Tf(k1) = vfix
                                 Else
                                     ' Column in band storage of global column j1 for row k1. For
                                     ' example, j1=50, k1=48, Mband=4 gives k2=6, two places right
@@ -218,7 +218,7 @@ Partial Public Class FlowTh3DCal4
                                     ' The known term moves to the right-hand side and the
                                     ' coefficient is zeroed, so the fixed column drops out of
                                     ' every other row.
-                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * bbb
+                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * vfix
                                     Tk(ks, k2) = 0.0
                                 End If
 150:                        Next k1
@@ -293,14 +293,14 @@ Partial Public Class FlowTh3DCal4
         Dim i, j, k,
             j1, j2, k1, k2, k3, ks, ke, ii As Integer
         Dim l, m, n As Integer
-        Dim Ndimp, TimeCal As String
-        Dim bat As Integer
-        Dim bbb As Double
+        Dim buff, tbuff As String
+        Dim mset As Integer
+        Dim vfix As Double
         Dim Neu, Ntot, kst, kb, ke1, msta, Kcon, ik As Integer
         Dim Me1, Nst, kc As Integer
         Dim Mband As Integer
         Dim Kstart, Kend, Kend1 As Integer
-        Dim system1 As Integer
+        Dim kv As Integer
 
         ''↓ ============================== グラフ表示準備
         Dim MyGraphics As System.Drawing.Graphics
@@ -313,7 +313,7 @@ Partial Public Class FlowTh3DCal4
         '' ============================== 画面表示
         System.Windows.Forms.Application.DoEvents()
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -405,19 +405,19 @@ Partial Public Class FlowTh3DCal4
 
                     If NumMat(ii) <> MatFlow(kfb) Then GoTo 220
 
-                    Ndimp = "要素" & Str(ii) & "   "
+                    buff = "要素" & Str(ii) & "   "
 
-                    system1 = 1
-                    Call TimCal(system1, TimeCal)
-                    Ndimp = Ndimp + TimeCal
+                    kv = 1
+                    Call TimCal(kv, tbuff)
+                    buff = buff + tbuff
 
                     MyGraphics.Clear(Color.White)
-                    MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+                    MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
-                    Call ElemMatrix(kfb, ii, Kcon, ik, Mband, Nst, ks, ke, bat)
+                    Call ElemMatrix(kfb, ii, Kcon, ik, Mband, Nst, ks, ke, mset)
 
                     '要素マトリクスの格納
-                    If bat > 0 Then
+                    If mset > 0 Then
                         StoreD(Mband, Nst, ks, ke)
 
                     End If
@@ -445,7 +445,7 @@ Partial Public Class FlowTh3DCal4
                         If JfixF(m, k) <= 0 Then GoTo 140
                         j1 = l + k
                         If j1 >= Kstart And j1 <= Kend Then
-                            bbb = VfixF(m, k)
+                            vfix = VfixF(m, k)
 
                             For k1 = Nst + 1 To Kend1
                                 ks = k1 - Nst    'S/Mの要素番号
@@ -459,12 +459,12 @@ Partial Public Class FlowTh3DCal4
                                             Tk(ks, k2) = 0.0
                                         End If
                                     Next k2
-                                    Tf(k1) = bbb
+                                    Tf(k1) = vfix
                                 Else
                                     k2 = j1 + Mband - k1    '幅
                                     If k2 <= 0 Then GoTo 150
                                     If k2 > Neu Then GoTo 150
-                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * bbb
+                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * vfix
                                     Tk(ks, k2) = 0.0
                                 End If
 150:                        Next k1
@@ -525,9 +525,9 @@ Partial Public Class FlowTh3DCal4
         ' than in blocks.
         Dim i, j, k, ii As Integer
         Dim l, m As Integer
-        Dim Ndimp, TimeCal As String
+        Dim buff, tbuff As String
         Dim Neu, Mband, NST, Kcon, ik, kc As Integer
-        Dim bbb As Double
+        Dim vfix As Double
         Dim icon As Single
 
 
@@ -539,7 +539,7 @@ Partial Public Class FlowTh3DCal4
         '文字の色
         Dim aBrush As System.Drawing.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -572,13 +572,13 @@ Partial Public Class FlowTh3DCal4
 
             If NumMat(ii) <> MatFlow(kfb) Then GoTo 220
 
-            Ndimp = "要素" & Str(ii) & "   "
+            buff = "要素" & Str(ii) & "   "
 
-            Call TimCal(1, TimeCal)
-            Ndimp = Ndimp + TimeCal
+            Call TimCal(1, tbuff)
+            buff = buff + tbuff
 
             MyGraphics.Clear(Color.White)
-            MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+            MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
             ' The block arguments are zero because Store adds each element into the full band
             ' matrix.
@@ -604,8 +604,8 @@ Partial Public Class FlowTh3DCal4
         ' RateMAmax=0.1 reports about 5 times. End then stops the whole application.
         If Dtime > RateMAmax Then
             icon = Dtime / RateMAmax
-            Ndimp = "計算時間間隔が" & Str(icon) & "倍ぐらい大き過ぎます！"
-            MsgBox(Ndimp, MsgBoxStyle.OkOnly, "計算エラー")
+            buff = "計算時間間隔が" & Str(icon) & "倍ぐらい大き過ぎます！"
+            MsgBox(buff, MsgBoxStyle.OkOnly, "計算エラー")
             End
         End If
 
@@ -618,9 +618,9 @@ Partial Public Class FlowTh3DCal4
             For m = 1 To Ndim
                 If JfixF(i, m) <= 0 Then GoTo 540
                 k = l + m
-                bbb = VfixF(i, m)
+                vfix = VfixF(i, m)
                 '行列への代入
-                Call RestCond(k, Mband, NST, bbb)
+                Call RestCond(k, Mband, NST, vfix)
 540:
             Next m
 600:    Next i
