@@ -719,9 +719,9 @@ Partial Public Class FlowTh3DCal4
         Dim isys, i, j, k, m, Ns, m1, m2 As Integer
         Dim jie, isn, istart, ie, [is], kg, mm, k9, m9, h9, KNN, KeyS As Integer
         Dim Kside, Nside4 As Integer
-        Dim Neu, msg As String
+        Dim buf, msg As String
         Dim alfa0, alfaT, Uave As Single
-        Dim Sum1, Tmin, Eps1, Utau6, VarM6, A0, Tgp As Single
+        Dim Sum1, UaveI, Eps1, Utau6, VarM6, A0, Tgp As Single
         Dim SumS, SumTG As Single
         Dim Sum1I, SumI, SumSideI, Sum1O, SumO, SumSideO As Single
         Dim KeySurf(8) As Integer
@@ -734,9 +734,9 @@ Partial Public Class FlowTh3DCal4
         Nside4 = 20
 
         '' ============================== クリア
-        Neu = "-------------------------------------------------------"
+        buf = "-------------------------------------------------------"
         If kout > 0 Then
-            SwK.WriteLine(Neu)
+            SwK.WriteLine(buf)
             SwK.WriteLine("＊＊ 要素面の流出入量の出力 ＊＊")
         End If
 
@@ -766,8 +766,8 @@ Partial Public Class FlowTh3DCal4
             Call InnerCheck2(1, Nelem)
 
             If kout > 0 Then
-                Neu = "＊ 流路番号 ＊,  " & Str(m)
-                SwK.WriteLine(Neu)
+                buf = "＊ 流路番号 ＊,  " & Str(m)
+                SwK.WriteLine(buf)
                 SwK.WriteLine("＜要素番号、面番号、面積、流出量、平均流速、平均温度＞")
             End If
 
@@ -985,9 +985,9 @@ Partial Public Class FlowTh3DCal4
 
             ' Mean inflow speed; it is negative because Sum1I is.
             If SumI = 0.0 Then
-                Tmin = 0.0
+                UaveI = 0.0
             Else
-                Tmin = Sum1I / SumI
+                UaveI = Sum1I / SumI
             End If
 
             If kout > 0 Then
@@ -1006,7 +1006,7 @@ Partial Public Class FlowTh3DCal4
 
                 msg = "    " & Str(SumI)
                 msg = msg & ",  " & Str(Sum1I)
-                msg = msg & ",  " & Str(Tmin)
+                msg = msg & ",  " & Str(UaveI)
                 msg = msg & ",  " & Str(alfa0)
                 SwK.WriteLine(msg)
                 SwK.WriteLine("［流出側合計］面積、流量、平均流速、平均温度")
