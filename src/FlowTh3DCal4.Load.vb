@@ -6,12 +6,12 @@ Partial Public Class FlowTh3DCal4
 
         Dim StrHH, StrK, StrT As String
         Dim Np, NLE, Ngadit, Icv, Nconv, Nvel, K, Kk, N, m, NvelF, Mband, MbandMax1, MbandMax, ntt, Nset As Integer
-        Dim Remain, Fw, Dvel, Kxy, Ts, Dtold, FreeMemory, Nga, sSngTime, RateTA, Time1, Time2, Time3, TsNLE As Single
-        Dim Tpo As Double
-        Dim SngTime1 As Date
-        Dim SngTime2 As Date
-        Dim SngTime3 As Date
-        Dim SngTimeNow As Date
+        Dim Remain, Fw, Dvel, Tleft, Ts, Dtold, FreeMemory, Nga, RmeshSum, RateTA, Time1, Time2, Time3, TsNLE As Single
+        Dim Dvelx As Double
+        Dim Clock1 As Date
+        Dim Clock2 As Date
+        Dim Clock3 As Date
+        Dim ClockNow As Date
 
         ' Text drawn through CreateGraphics is not kept when the box repaints, so each status line
         ' is redrawn after a clear.
@@ -126,7 +126,7 @@ Partial Public Class FlowTh3DCal4
             '  初期温度セット
             TempInitSet()
 
-            sSngTime = NKmax
+            RmeshSum = NKmax
             Nga = 0
 
             NLE = 0
@@ -146,7 +146,7 @@ Partial Public Class FlowTh3DCal4
                     Application.DoEvents()
                     '
                     '  マトリックス作成・解
-                    MatrixCalc(m, Icv, Nvel, K, Tpo)
+                    MatrixCalc(m, Icv, Nvel, K, Dvelx)
                     Iconv(m) = Icv
                     If Icv = 0 Then Nconv = 0
                     ' A failed flow ends the pass, so no later flow overwrites its negative Nvel.
@@ -190,13 +190,13 @@ Partial Public Class FlowTh3DCal4
                     Nga = Nga + (NKmax - K + 1)
                 End If
 
-                ProgressBar1.Value = 100 * Nga / sSngTime
+                ProgressBar1.Value = 100 * Nga / RmeshSum
 
                 ' A remaining-time estimate needs at least one finished iteration.
                 If K > 1 Then
-                    SngTimeNow = Now()  '   ver8.0
-                    RateTA = TimeLap(Timst, SngTimeNow)
-                    Remain = sSngTime - Nga
+                    ClockNow = Now()  '   ver8.0
+                    RateTA = TimeLap(Timst, ClockNow)
+                    Remain = RmeshSum - Nga
                     ReqTime(Nga, Remain, RateTA)
                 End If
 
@@ -232,16 +232,16 @@ Partial Public Class FlowTh3DCal4
             ' the bar shows Fw1.
             Fw = 100 / Ntime
 
-            sSngTime = Ntime
+            RmeshSum = Ntime
             TimeNew = 0.0
             InitDataSet()
             '
             ResFile3TU(0)
             '
-            SngTime2 = Now()
+            Clock2 = Now()
 
             Time2 = 0
-            SngTime3 = SngTime2
+            Clock3 = Clock2
 
             Time3 = 0
 
@@ -288,11 +288,11 @@ Partial Public Class FlowTh3DCal4
 
                 ' Keep the last three wall-clock and simulated times, so the rate can come from a
                 ' step that spans at least one Dtime.
-                SngTime1 = SngTime2
+                Clock1 = Clock2
                 Time1 = Time2
-                SngTime2 = SngTime3
+                Clock2 = Clock3
                 Time2 = Time3
-                SngTime3 = Now()
+                Clock3 = Now()
                 Time3 = TimeNew
 
                 ' The 0.00001 margin absorbs single-precision rounding, and TimeNew is snapped
@@ -316,13 +316,13 @@ Partial Public Class FlowTh3DCal4
                     ' If the previous interval was shorter than Dtime, use the latest interval for
                     ' the rate.
                     If Remain >= Dtime Then
-                        RateTA = TimeLap(SngTime1, SngTime2)
+                        RateTA = TimeLap(Clock1, Clock2)
                     Else
                         Remain = Dtime
-                        RateTA = TimeLap(SngTime2, SngTime3)
+                        RateTA = TimeLap(Clock2, Clock3)
                     End If
 
-                    ReqTimeT(Nga, sSngTime, Remain, RateTA)
+                    ReqTimeT(Nga, RmeshSum, Remain, RateTA)
                     Fw1 = Fw1 + Fw
                     ProgressBar1.Value = 100 * Fw1 / Fw2
 
@@ -340,17 +340,17 @@ Partial Public Class FlowTh3DCal4
 
                     If Dvel < Ts AndAlso Dvel = Dtime Then
                         '  流速変化による決定
-                        DvelCalc(Tpo)
-                        If Tpo <= 0.5 * DvelMax Then Dvel = 1.5 * Dtime
+                        DvelCalc(Dvelx)
+                        If Dvelx <= 0.5 * DvelMax Then Dvel = 1.5 * Dtime
                         If Dvel > 0.5 * RateMAmax Then Dvel = 0.5 * RateMAmax
                         If Dvel > Ts - 0.00001 Then Dvel = Ts
                     End If
                     '
-                    Kxy = TsNLE - TimeNew
+                    Tleft = TsNLE - TimeNew
                     ' Shorten the step so it lands exactly on the next output time. For example,
                     ' TsNLE 15, TimeNew 14.2 and Dvel 1.5 give Dtime 0.8.
-                    If Kxy < Dvel + 0.00001 Then
-                        Dtime = Kxy
+                    If Tleft < Dvel + 0.00001 Then
+                        Dtime = Tleft
                     Else
                         Dtime = Dvel
                     End If
