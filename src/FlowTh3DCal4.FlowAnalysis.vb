@@ -1049,14 +1049,14 @@ Partial Public Class FlowTh3DCal4
 
         ' Adds each surface heat flux Pnorm onto the load vector Tf by Gauss integration over the
         ' element face. Tf is not cleared here, so the flux accumulates onto what is present.
-        Dim i, ne, [IS], ELE4, NuQT, jj, NP, i9 As Integer
+        Dim i, ne, [IS], nb, NuQT, jj, NP, i9 As Integer
         Dim Ns As Integer
         Dim KeyS, k, m2, n2 As Integer
         Dim KeySurf(8) As Integer
-        Dim KUVL(3) As Double
-        Dim JacoD, XWeight, Sgn8, alfa0 As Double
+        Dim gpos(3) As Double
+        Dim JacoD, XWeight, gg, heatflux As Double
 
-        ELE4 = 20
+        nb = 20
 
         For NuQT = 1 To Nflux
 
@@ -1064,18 +1064,18 @@ Partial Public Class FlowTh3DCal4
             [IS] = KsurfFlux(NuQT, 1)    '要素番号
 
             '要素面の境界条件を求める（要素の面番号）
-            Call SurfaceCond(KsurfFlux(NuQT, 2), KeyS, KeySurf, KUVL)
+            Call SurfaceCond(KsurfFlux(NuQT, 2), KeyS, KeySurf, gpos)
 
             '要素の面を構成するノード毎の座標を読み込む
 
-            For i = 1 To ELE4
+            For i = 1 To nb
                 NP = NNelem([IS], i)
                 XE(i) = Xdata(NP)
                 YE(i) = Ydata(NP)
                 ZE(i) = Zdata(NP)
             Next
             '法線単位ベクトルの要素方向成分を求める
-            alfa0 = Pnorm(NuQT)
+            heatflux = Pnorm(NuQT)
             'Gauss積分幅の計算
             Select Case KeyS
                 Case 1
@@ -1092,14 +1092,14 @@ Partial Public Class FlowTh3DCal4
             For Ns = 1 To Ngaus
 
                 ' n2 is the fixed direction across the face; k and m2 vary over the Gauss points.
-                KUVL(k) = PosGaus(Ns)
+                gpos(k) = PosGaus(Ns)
                 For i9 = 1 To Ngaus
 
-                    KUVL(m2) = PosGaus(i9)
+                    gpos(m2) = PosGaus(i9)
 
                     ne = ne + 1
 
-                    Call ShapeFunc(1, KUVL(1), KUVL(2), KUVL(3))
+                    Call ShapeFunc(1, gpos(1), gpos(2), gpos(3))
 
                     Call JacobElem2([IS], ne, JacoD, KeySurf)
 
@@ -1108,9 +1108,9 @@ Partial Public Class FlowTh3DCal4
 
                     For i = 1 To 3
 
-                        Sgn8 = RinvJ(i, n2)
+                        gg = RinvJ(i, n2)
 
-                        XWeight = XWeight + (Sgn8 * Sgn8)
+                        XWeight = XWeight + (gg * gg)
 
                     Next
 
@@ -1125,7 +1125,7 @@ Partial Public Class FlowTh3DCal4
                         NP = NNelem([IS], jj)
                         ' Tf is indexed here by the element's node number directly, not by
                         ' NumTransP; a positive Pnorm lowers Tf.
-                        Tf(NP) = Tf(NP) - alfa0 * Shape(jj) * XWeight
+                        Tf(NP) = Tf(NP) - heatflux * Shape(jj) * XWeight
 
                     Next
 
