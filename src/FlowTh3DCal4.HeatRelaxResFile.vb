@@ -301,7 +301,7 @@ Partial Public Class FlowTh3DCal4
 	Private Sub RelaxPress2(ByVal kfb As Integer)
 		'------------------------------------------
 		Dim K, j As Integer
-		Dim Tfn, Tfo, Tfox, RFn As Double
+		Dim Tfn, Tfo, RFn As Double
 
 		For K = 1 To FlowTh3DCom.Npoint
 			If FlowTh3DCom.NumTransF(K) = kfb Then
@@ -311,7 +311,6 @@ Partial Public Class FlowTh3DCal4
 				If j > 0 And KRelax(kfb, j) > 0 Then
 					Tfn = Tf(j)
 					Tfo = Vold(kfb, j)
-					Tfox = Voldx(kfb, j)
 					RFn = FlowTh3DCom.RelaxCalF1(Tfn, Tfo)
 					Tf(j) = RFn
 					FlowTh3DCom.Tff(kfb, j) = RFn
