@@ -1,6 +1,3 @@
-Imports System.IO
-
-
 Partial Public Class FlowTh3DCal4
     Inherits System.Windows.Forms.Form
 #Region "全体"
@@ -16,14 +13,14 @@ Partial Public Class FlowTh3DCal4
         Dim i, j, k,
             j1, j2, k1, k2, k3, ks, ke, ii As Integer
         Dim l, m, n As Integer
-        Dim Ndimp, TimeCal As String
-        Dim bat As Integer
-        Dim bbb As Double
+        Dim buff, tbuff As String
+        Dim mset As Integer
+        Dim vfix As Double
         Dim Neu, Ntot, kst, kb, ke1, msta, Kcon, ikc As Integer
         Dim Me1, Nst, kc As Integer
         Dim Mband As Integer
         Dim Kstart, Kend, Kend1 As Integer
-        Dim system1 As Integer
+        Dim kv As Integer
 
         ''↓ ============================== グラフ表示準備
         Dim MyGraphics As System.Drawing.Graphics
@@ -36,7 +33,7 @@ Partial Public Class FlowTh3DCal4
         '' ============================== 画面表示
         System.Windows.Forms.Application.DoEvents()
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -141,21 +138,21 @@ Partial Public Class FlowTh3DCal4
                     ' toward the DoEvents interval.
                     If NumMat(ii) <> MatFlow(kfb) Then GoTo 200
 
-                    Ndimp = "要素" & Str(ii) & "   "
+                    buff = "要素" & Str(ii) & "   "
 
-                    system1 = 1
-                    Call TimCal(system1, TimeCal)
-                    Ndimp = Ndimp + TimeCal
+                    kv = 1
+                    Call TimCal(kv, tbuff)
+                    buff = buff + tbuff
 
                     MyGraphics.Clear(Color.White)
-                    MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+                    MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
-                    Call ElemMatrix(kfb, ii, Kcon, ikc, Mband, Nst, ks, ke, bat)
+                    Call ElemMatrix(kfb, ii, Kcon, ikc, Mband, Nst, ks, ke, mset)
 
                     '要素マトリクスの格納
 
-                    If bat > 0 Then
-                        ' Only elements for which ElemMatrix sets bat positive are added to the
+                    If mset > 0 Then
+                        ' Only elements for which ElemMatrix sets mset positive are added to the
                         ' window.
                         StoreD(Mband, Nst, ks, ke)
 
@@ -190,7 +187,7 @@ Partial Public Class FlowTh3DCal4
                         ' Fixed values outside this window's assembled rows are left for the block
                         ' that owns them.
                         If j1 >= Kstart And j1 <= Kend Then
-                            bbb = VfixF(m, k)
+                            vfix = VfixF(m, k)
 
                             For k1 = Nst + 1 To Kend1
                                 ' ks is reused here as the row inside the window; it is set again
@@ -209,7 +206,7 @@ Partial Public Class FlowTh3DCal4
                                             Tk(ks, k2) = 0.0
                                         End If
                                     Next k2
-                                    Tf(k1) = bbb
+                                    Tf(k1) = vfix
                                 Else
                                     ' Column in band storage of global column j1 for row k1. For
                                     ' example, j1=50, k1=48, Mband=4 gives k2=6, two places right
@@ -221,7 +218,7 @@ Partial Public Class FlowTh3DCal4
                                     ' The known term moves to the right-hand side and the
                                     ' coefficient is zeroed, so the fixed column drops out of
                                     ' every other row.
-                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * bbb
+                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * vfix
                                     Tk(ks, k2) = 0.0
                                 End If
 150:                        Next k1
@@ -296,14 +293,14 @@ Partial Public Class FlowTh3DCal4
         Dim i, j, k,
             j1, j2, k1, k2, k3, ks, ke, ii As Integer
         Dim l, m, n As Integer
-        Dim Ndimp, TimeCal As String
-        Dim bat As Integer
-        Dim bbb As Double
+        Dim buff, tbuff As String
+        Dim mset As Integer
+        Dim vfix As Double
         Dim Neu, Ntot, kst, kb, ke1, msta, Kcon, ik As Integer
         Dim Me1, Nst, kc As Integer
         Dim Mband As Integer
         Dim Kstart, Kend, Kend1 As Integer
-        Dim system1 As Integer
+        Dim kv As Integer
 
         ''↓ ============================== グラフ表示準備
         Dim MyGraphics As System.Drawing.Graphics
@@ -316,7 +313,7 @@ Partial Public Class FlowTh3DCal4
         '' ============================== 画面表示
         System.Windows.Forms.Application.DoEvents()
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -408,19 +405,19 @@ Partial Public Class FlowTh3DCal4
 
                     If NumMat(ii) <> MatFlow(kfb) Then GoTo 220
 
-                    Ndimp = "要素" & Str(ii) & "   "
+                    buff = "要素" & Str(ii) & "   "
 
-                    system1 = 1
-                    Call TimCal(system1, TimeCal)
-                    Ndimp = Ndimp + TimeCal
+                    kv = 1
+                    Call TimCal(kv, tbuff)
+                    buff = buff + tbuff
 
                     MyGraphics.Clear(Color.White)
-                    MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+                    MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
-                    Call ElemMatrix(kfb, ii, Kcon, ik, Mband, Nst, ks, ke, bat)
+                    Call ElemMatrix(kfb, ii, Kcon, ik, Mband, Nst, ks, ke, mset)
 
                     '要素マトリクスの格納
-                    If bat > 0 Then
+                    If mset > 0 Then
                         StoreD(Mband, Nst, ks, ke)
 
                     End If
@@ -448,7 +445,7 @@ Partial Public Class FlowTh3DCal4
                         If JfixF(m, k) <= 0 Then GoTo 140
                         j1 = l + k
                         If j1 >= Kstart And j1 <= Kend Then
-                            bbb = VfixF(m, k)
+                            vfix = VfixF(m, k)
 
                             For k1 = Nst + 1 To Kend1
                                 ks = k1 - Nst    'S/Mの要素番号
@@ -462,12 +459,12 @@ Partial Public Class FlowTh3DCal4
                                             Tk(ks, k2) = 0.0
                                         End If
                                     Next k2
-                                    Tf(k1) = bbb
+                                    Tf(k1) = vfix
                                 Else
                                     k2 = j1 + Mband - k1    '幅
                                     If k2 <= 0 Then GoTo 150
                                     If k2 > Neu Then GoTo 150
-                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * bbb
+                                    Tf(k1) = Tf(k1) - Tk(ks, k2) * vfix
                                     Tk(ks, k2) = 0.0
                                 End If
 150:                        Next k1
@@ -528,9 +525,9 @@ Partial Public Class FlowTh3DCal4
         ' than in blocks.
         Dim i, j, k, ii As Integer
         Dim l, m As Integer
-        Dim Ndimp, TimeCal As String
+        Dim buff, tbuff As String
         Dim Neu, Mband, NST, Kcon, ik, kc As Integer
-        Dim bbb As Double
+        Dim vfix As Double
         Dim icon As Single
 
 
@@ -542,7 +539,7 @@ Partial Public Class FlowTh3DCal4
         '文字の色
         Dim aBrush As System.Drawing.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
-        TimeCal = ""
+        tbuff = ""
 
         '1----接点数の計算
         Mband = MbandF(kfb)
@@ -575,13 +572,13 @@ Partial Public Class FlowTh3DCal4
 
             If NumMat(ii) <> MatFlow(kfb) Then GoTo 220
 
-            Ndimp = "要素" & Str(ii) & "   "
+            buff = "要素" & Str(ii) & "   "
 
-            Call TimCal(1, TimeCal)
-            Ndimp = Ndimp + TimeCal
+            Call TimCal(1, tbuff)
+            buff = buff + tbuff
 
             MyGraphics.Clear(Color.White)
-            MyGraphics.DrawString(Ndimp, MyFont, aBrush, 1, 1)
+            MyGraphics.DrawString(buff, MyFont, aBrush, 1, 1)
 
             ' The block arguments are zero because Store adds each element into the full band
             ' matrix.
@@ -607,8 +604,8 @@ Partial Public Class FlowTh3DCal4
         ' RateMAmax=0.1 reports about 5 times. End then stops the whole application.
         If Dtime > RateMAmax Then
             icon = Dtime / RateMAmax
-            Ndimp = "計算時間間隔が" & Str(icon) & "倍ぐらい大き過ぎます！"
-            MsgBox(Ndimp, MsgBoxStyle.OkOnly, "計算エラー")
+            buff = "計算時間間隔が" & Str(icon) & "倍ぐらい大き過ぎます！"
+            MsgBox(buff, MsgBoxStyle.OkOnly, "計算エラー")
             End
         End If
 
@@ -621,9 +618,9 @@ Partial Public Class FlowTh3DCal4
             For m = 1 To Ndim
                 If JfixF(i, m) <= 0 Then GoTo 540
                 k = l + m
-                bbb = VfixF(i, m)
+                vfix = VfixF(i, m)
                 '行列への代入
-                Call RestCond(k, Mband, NST, bbb)
+                Call RestCond(k, Mband, NST, vfix)
 540:
             Next m
 600:    Next i
@@ -722,9 +719,9 @@ Partial Public Class FlowTh3DCal4
         Dim isys, i, j, k, m, Ns, m1, m2 As Integer
         Dim jie, isn, istart, ie, [is], kg, mm, k9, m9, h9, KNN, KeyS As Integer
         Dim Kside, Nside4 As Integer
-        Dim Neu, msg As String
+        Dim buf, msg As String
         Dim alfa0, alfaT, Uave As Single
-        Dim Sum1, Tmin, Eps1, Utau6, VarM6, A0, Tgp As Single
+        Dim Sum1, UaveI, Eps1, Utau6, VarM6, A0, Tgp As Single
         Dim SumS, SumTG As Single
         Dim Sum1I, SumI, SumSideI, Sum1O, SumO, SumSideO As Single
         Dim KeySurf(8) As Integer
@@ -737,9 +734,9 @@ Partial Public Class FlowTh3DCal4
         Nside4 = 20
 
         '' ============================== クリア
-        Neu = "-------------------------------------------------------"
+        buf = "-------------------------------------------------------"
         If kout > 0 Then
-            SwK.WriteLine(Neu)
+            SwK.WriteLine(buf)
             SwK.WriteLine("＊＊ 要素面の流出入量の出力 ＊＊")
         End If
 
@@ -769,8 +766,8 @@ Partial Public Class FlowTh3DCal4
             Call InnerCheck2(1, Nelem)
 
             If kout > 0 Then
-                Neu = "＊ 流路番号 ＊,  " & Str(m)
-                SwK.WriteLine(Neu)
+                buf = "＊ 流路番号 ＊,  " & Str(m)
+                SwK.WriteLine(buf)
                 SwK.WriteLine("＜要素番号、面番号、面積、流出量、平均流速、平均温度＞")
             End If
 
@@ -988,9 +985,9 @@ Partial Public Class FlowTh3DCal4
 
             ' Mean inflow speed; it is negative because Sum1I is.
             If SumI = 0.0 Then
-                Tmin = 0.0
+                UaveI = 0.0
             Else
-                Tmin = Sum1I / SumI
+                UaveI = Sum1I / SumI
             End If
 
             If kout > 0 Then
@@ -1009,7 +1006,7 @@ Partial Public Class FlowTh3DCal4
 
                 msg = "    " & Str(SumI)
                 msg = msg & ",  " & Str(Sum1I)
-                msg = msg & ",  " & Str(Tmin)
+                msg = msg & ",  " & Str(UaveI)
                 msg = msg & ",  " & Str(alfa0)
                 SwK.WriteLine(msg)
                 SwK.WriteLine("［流出側合計］面積、流量、平均流速、平均温度")
@@ -1052,14 +1049,14 @@ Partial Public Class FlowTh3DCal4
 
         ' Adds each surface heat flux Pnorm onto the load vector Tf by Gauss integration over the
         ' element face. Tf is not cleared here, so the flux accumulates onto what is present.
-        Dim i, ne, [IS], ELE4, NuQT, jj, NP, i9 As Integer
+        Dim i, ne, [IS], nb, NuQT, jj, NP, i9 As Integer
         Dim Ns As Integer
         Dim KeyS, k, m2, n2 As Integer
         Dim KeySurf(8) As Integer
-        Dim KUVL(3) As Double
-        Dim JacoD, XWeight, Sgn8, alfa0 As Double
+        Dim gpos(3) As Double
+        Dim JacoD, XWeight, gg, heatflux As Double
 
-        ELE4 = 20
+        nb = 20
 
         For NuQT = 1 To Nflux
 
@@ -1067,18 +1064,18 @@ Partial Public Class FlowTh3DCal4
             [IS] = KsurfFlux(NuQT, 1)    '要素番号
 
             '要素面の境界条件を求める（要素の面番号）
-            Call SurfaceCond(KsurfFlux(NuQT, 2), KeyS, KeySurf, KUVL)
+            Call SurfaceCond(KsurfFlux(NuQT, 2), KeyS, KeySurf, gpos)
 
             '要素の面を構成するノード毎の座標を読み込む
 
-            For i = 1 To ELE4
+            For i = 1 To nb
                 NP = NNelem([IS], i)
                 XE(i) = Xdata(NP)
                 YE(i) = Ydata(NP)
                 ZE(i) = Zdata(NP)
             Next
             '法線単位ベクトルの要素方向成分を求める
-            alfa0 = Pnorm(NuQT)
+            heatflux = Pnorm(NuQT)
             'Gauss積分幅の計算
             Select Case KeyS
                 Case 1
@@ -1095,14 +1092,14 @@ Partial Public Class FlowTh3DCal4
             For Ns = 1 To Ngaus
 
                 ' n2 is the fixed direction across the face; k and m2 vary over the Gauss points.
-                KUVL(k) = PosGaus(Ns)
+                gpos(k) = PosGaus(Ns)
                 For i9 = 1 To Ngaus
 
-                    KUVL(m2) = PosGaus(i9)
+                    gpos(m2) = PosGaus(i9)
 
                     ne = ne + 1
 
-                    Call ShapeFunc(1, KUVL(1), KUVL(2), KUVL(3))
+                    Call ShapeFunc(1, gpos(1), gpos(2), gpos(3))
 
                     Call JacobElem2([IS], ne, JacoD, KeySurf)
 
@@ -1111,9 +1108,9 @@ Partial Public Class FlowTh3DCal4
 
                     For i = 1 To 3
 
-                        Sgn8 = RinvJ(i, n2)
+                        gg = RinvJ(i, n2)
 
-                        XWeight = XWeight + (Sgn8 * Sgn8)
+                        XWeight = XWeight + (gg * gg)
 
                     Next
 
@@ -1128,7 +1125,7 @@ Partial Public Class FlowTh3DCal4
                         NP = NNelem([IS], jj)
                         ' Tf is indexed here by the element's node number directly, not by
                         ' NumTransP; a positive Pnorm lowers Tf.
-                        Tf(NP) = Tf(NP) - alfa0 * Shape(jj) * XWeight
+                        Tf(NP) = Tf(NP) - heatflux * Shape(jj) * XWeight
 
                     Next
 

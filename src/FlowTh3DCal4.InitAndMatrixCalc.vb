@@ -26,7 +26,6 @@ Partial Public Class FlowTh3DCal4
 		Dim gg, heatflux, hx As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		For ns1 = 1 To Nflux
 			NumE = KsurfFlux(ns1, 1)
 			ksurf = KsurfFlux(ns1, 2)
@@ -117,7 +116,6 @@ Partial Public Class FlowTh3DCal4
 		Dim hx As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		' This is the undivided form, so Tk rows are global node numbers.
 		For ns1 = 1 To Namb
 			NumE = KsurfAmb(ns1, 1)
@@ -218,7 +216,6 @@ Partial Public Class FlowTh3DCal4
 		Dim alp, alp2, beta, aa, bb, hx, hb As Double
 		Const nb As Integer = 20
 		Const NsurfE As Integer = 8
-		Const Ndim As Integer = 3
 		For ns1 = 1 To Namb
 			NumE = KsurfAmb(ns1, 1)
 			ksurf = KsurfAmb(ns1, 2)
@@ -292,7 +289,7 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	'-------------------------------------------------------------------------------------------------
-	' 初期設定 -----------------------11111111111
+	' 初期設定
 	'-------------------------------------------------------------------------------------------------
 	Private Sub InitDataSet()
 		Dim ni As Integer
@@ -398,7 +395,7 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	'-------------------------------------------------------------------------------------------------
-	' 各種変数の初期設定、速度境界条件の設定 ------ 2222222222222
+	' 各種変数の初期設定、速度境界条件の設定
 	'-------------------------------------------------------------------------------------------------
 	Private Sub InitialSet1(kfb As Integer)
 		Dim i As Integer
@@ -559,7 +556,7 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	'-------------------------------------------------------------------------------------------------
-	' 質量保存、温度境界条件によるプレフィックス変数の設定 ----3333333333333
+	' 質量保存、温度境界条件によるプレフィックス変数の設定
 	'-------------------------------------------------------------------------------------------------
 	Private Sub InitialSet1T()
 		Dim i As Integer
@@ -601,12 +598,11 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	'-------------------------------------------------------------------------------------------------
-	' マトリックスに従属係数の計算（順解析） -----4444444444444
+	' マトリックスに従属係数の計算（順解析）
 	'-------------------------------------------------------------------------------------------------
 	Private Sub MatrixCalc(kfb As Integer, ByRef iconv As Integer, ByRef ierror As Integer, ik As Integer, ByRef bb As Double)
 		Dim n As Integer
 		Dim nb As Integer
-		Dim nbx As Integer
 
 		Dim cc As Double
 
@@ -627,8 +623,7 @@ Partial Public Class FlowTh3DCal4
 		'---- 上下流速０の場合に発生することがある不適切な解 -------
 		PressCheck(nb)
 
-		nbx = nb
-		For n = 1 To nbx
+		For n = 1 To nb
 			Tff(kfb, n) = Tf(n)
 		Next n
 
@@ -658,11 +653,10 @@ Partial Public Class FlowTh3DCal4
 	End Sub
 
 	'-------------------------------------------------------------------------------------------------
-	' マトリックスに従属係数の計算（順解析） --5555555555555555
+	' マトリックスに従属係数の計算（順解析）
 	'-------------------------------------------------------------------------------------------------
 	Private Sub MatrixCalcT(kfb As Integer, ByRef ierror As Integer)
 		Dim n As Integer
-		Dim nbx As Integer
 		Dim nb As Integer
 
 		nb = NpointF(kfb) * Ndim
@@ -678,8 +672,7 @@ Partial Public Class FlowTh3DCal4
 		'---- 上下流速０の場合に発生することがある不適切な解 -------
 		PressCheck(nb)
 
-		nbx = nb
-		For n = 1 To nbx
+		For n = 1 To nb
 			Tff(kfb, n) = Tf(n)
 		Next
 
@@ -693,19 +686,16 @@ Partial Public Class FlowTh3DCal4
 		System.Windows.Forms.Application.DoEvents()
 		Dim ni As Integer
 		Dim n As Integer
-		Dim i5 As Double
 		Dim Tx As Double
-		Dim i_Dump As Integer
-		Dim d_Dump As Double
+		Dim ierror As Integer
 		Dim x As Double
 		Dim zc As Double
-		Dim Told1 As Double
 
 		' The choice here rests on Npoint, not on the flow unknown count used in MatrixCalc.
 		If NDmatrix < 2 Or Npoint <= NxF Then
-			TempAnalysis(i_Dump, ik, mbht)
+			TempAnalysis(ierror, ik, mbht)
 		Else
-			TempAnalysisD(i_Dump, ik, mbht)
+			TempAnalysisD(ierror, ik, mbht)
 		End If
 
 		For n = 1 To Npoint
@@ -721,9 +711,7 @@ Partial Public Class FlowTh3DCal4
 				For ni = 1 To Npoint
 					If NumTransF(ni) > 0 Then
 						x = Tf(ni)
-						Told1 = Told(ni)
-						i5 = Toldx(ni)
-						RelaxCalcD(x, Told1, i5)
+						RelaxCalcD(x, Told(ni), Toldx(ni))
 						Tf(ni) = x
 						Tft(ni) = x
 					End If
@@ -739,18 +727,15 @@ Partial Public Class FlowTh3DCal4
 		System.Windows.Forms.Application.DoEvents()
 		Dim ni As Integer
 		Dim n As Integer
-		Dim i5 As Double
 		Dim Tx As Double
-		Dim i_Dump As Integer
-		Dim d_Dump As Double
+		Dim ierror As Integer
 		Dim x As Double
 		Dim zc As Double
-		Dim Told1 As Double
 
 		If NDmatrix < 2 Or Npoint <= NxF Then
-			TempAnalysisT(i_Dump, mbht)
+			TempAnalysisT(ierror, mbht)
 		Else
-			TempAnalysisDT(i_Dump, mbht)
+			TempAnalysisDT(ierror, mbht)
 		End If
 
 		For n = 1 To Npoint
@@ -766,9 +751,7 @@ Partial Public Class FlowTh3DCal4
 		If Stempold > 0 And zc > Stempold Then
 			For ni = 1 To Npoint
 				x = Tf(ni)
-				Told1 = Told(ni)
-				i5 = Toldx(ni)
-				RelaxCalc(x, Told1, i5)
+				RelaxCalc(x, Told(ni), Toldx(ni))
 				Tf(ni) = x
 				Tft(ni) = x
 			Next
