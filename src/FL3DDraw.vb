@@ -1007,8 +1007,7 @@ Public Class FL3DDraw
                     KeyCtrl = 0
                 Else
                     Kii = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
-                    ' 6 is MsgBoxResult.Yes.
-                    If Kii = 6 Then
+                    If Kii = MsgBoxResult.Yes Then
                         Dim Karea() As Integer
                         ReDim Karea(Nelem)
                         ' The visible element flags are backed up so they can be restored if the

@@ -996,8 +996,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
                 If e.Button = MouseButtons.Left Then
                     kx = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
 
-                    ' 6 is MsgBoxResult.Yes.
-                    If kx = 6 Then
+                    If kx = MsgBoxResult.Yes Then
                         ' 元の画面座標系に戻し
                         Xmouse(1) = (x1 - Xmove) / DrawRatio : Ymouse(1) = (y1 - Ymove) / DrawRatio
                         Xmouse(2) = (x2 - Xmove) / DrawRatio : Ymouse(2) = (y2 - Ymove) / DrawRatio
