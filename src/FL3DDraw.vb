@@ -961,7 +961,7 @@ Public Class FL3DDraw
                         If kangle > 0 Then
                             ' The eye elevation in degrees is atan(Eyeh / Rlenmodel). With the
                             ' defaults HFactor 2 and DistFactor 3, this is atan(2/3) ≈ 33.7°.
-                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / 3.141593F
+                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / Pai
                             ' The model is tilted by 90 − EyeAngle, rotated about Z by Rdr, then
                             ' tilted back. The net effect is a rotation about the viewing
                             ' direction, not about the model's Z axis.
