@@ -144,9 +144,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             ' angle along the shaft.
             If dx <> 0 Then
                 If dx > 0 Then
-                    ThetaA = CType(Atan(dy / dx), Single)
+                    ThetaA = Atan(dy / dx)
                 Else
-                    ThetaA = CType(Atan(dy / dx) + CSng(PI), Single)
+                    ThetaA = Atan(dy / dx) + CSng(PI)
                 End If
             Else
                 If dy >= 0 Then
@@ -157,15 +157,15 @@ TagD:           bufd = fin.ReadLine.Split(",")
             End If
             ' Barbs are 0.3 times the shaft length times Carrow, so a 50 px shaft with Carrow 1
             ' gives 15 px barbs. A zero-length shaft gives zero-length barbs.
-            L = CType(CType(Sqrt(dx * dx + dy * dy), Single) * 0.3 * Carrow, Single)
+            L = CType(Sqrt(dx * dx + dy * dy), Single) * 0.3 * Carrow
             For k = 1 To 2
                 If k = 1 Then
                     ThetaB = ThetaA + a
                 Else
                     ThetaB = ThetaA - a
                 End If
-                x3 = CType(x2 + L * Cos(ThetaB), Single)
-                y3 = CType(y2 + L * Sin(ThetaB), Single)
+                x3 = x2 + L * Cos(ThetaB)
+                y3 = y2 + L * Sin(ThetaB)
                 gr.DrawLine(pns, x2, y2, x3, y3)
             Next k
 
@@ -201,14 +201,14 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Next ke
 
         If deltamax > 0 Then
-            deltamax = CType(Sqrt(deltamax), Single)
+            deltamax = Sqrt(deltamax)
             deltam = 0
             For kk = 1 To 3
                 deltam = deltam + (AxisMax(kk) - AxisMin(kk)) ^ 2
             Next kk
-            deltam = CType(Sqrt(deltam), Single)
+            deltam = Sqrt(deltam)
 
-            dispmag = CType(dratio / (deltamax / deltam), Single)
+            dispmag = dratio / (deltamax / deltam)
 
         Else
             ' With all speeds zero there is nothing to divide by, so the factor falls back to 1.
@@ -385,14 +385,14 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Dim p1, p2 As New Point
         ' Rectangle の各パラメータの設定
         If Xmouse(1) <= Xmouse(2) Then
-            p1.X = CType(Xmouse(1), Integer) : p2.X = CType(Xmouse(2), Integer)
+            p1.X = Xmouse(1) : p2.X = Xmouse(2)
         Else
-            p1.X = CType(Xmouse(2), Integer) : p2.X = CType(Xmouse(1), Integer)
+            p1.X = Xmouse(2) : p2.X = Xmouse(1)
         End If
         If Ymouse(1) <= Ymouse(2) Then
-            p1.Y = CType(Ymouse(1), Integer) : p2.Y = CType(Ymouse(2), Integer)
+            p1.Y = Ymouse(1) : p2.Y = Ymouse(2)
         Else
-            p1.Y = CType(Ymouse(2), Integer) : p2.Y = CType(Ymouse(1), Integer)
+            p1.Y = Ymouse(2) : p2.Y = Ymouse(1)
         End If
 
         ' 座標系の変換( クライアント → スクリーン )
@@ -487,7 +487,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
             If Yupper < dyy + 50 Then dyy = ymc - radius - 54
         End If
 
-        vel = CType(Sqrt(pos(1) ^ 2 + pos(2) ^ 2 + pos(3) ^ 2), Single)
+        vel = Sqrt(pos(1) ^ 2 + pos(2) ^ 2 + pos(3) ^ 2)
         buf = "全速" + Str(vel) + vbCrLf
 
         buf = buf + "Ｕ " + Str(pos(1)) + vbCrLf
@@ -623,9 +623,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             xstore(3) = DispFactor
         End If
 
-        DistFactor = CType(Val(TextBox1.Text), Single)
-        HFactor = CType(Val(TextBox2.Text), Single)
-        LineWidth = CType(Val(TextBox3.Text), Integer)
+        DistFactor = Val(TextBox1.Text)
+        HFactor = Val(TextBox2.Text)
+        LineWidth = Val(TextBox3.Text)
         ' Line width is kept in 1 to 3; Val gives 0 for non-numeric text, which becomes 1.
         If LineWidth < 1 Then
             LineWidth = 1
@@ -633,9 +633,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             LineWidth = 3
         End If
         Dim k As Integer = KdispFlow
-        KdispFlow = CType(Val(TextBox4.Text), Integer)
-        DispFactor = CType(Val(TextBox5.Text), Single)
-        Carrow = CType(Val(TextBox6.Text), Single)
+        KdispFlow = Val(TextBox4.Text)
+        DispFactor = Val(TextBox5.Text)
+        Carrow = Val(TextBox6.Text)
 
         If k <> KdispFlow Then  '流路表示
             KE1 = 1 : KE2 = Nelem
@@ -868,9 +868,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
                         If Ymouse(1) > Ymouse(2) Then
                             kx = Ymouse(1) : Ymouse(1) = Ymouse(2) : Ymouse(2) = kx
                         End If
-                        XYfocus.X = CType(Xmouse(1), Integer) : XYfocus.Y = CType(Ymouse(1), Integer)
-                        XYfocus.Width = CType(Xmouse(2) - Xmouse(1), Integer)
-                        XYfocus.Height = CType(Ymouse(2) - Ymouse(1), Integer)
+                        XYfocus.X = Xmouse(1) : XYfocus.Y = Ymouse(1)
+                        XYfocus.Width = Xmouse(2) - Xmouse(1)
+                        XYfocus.Height = Ymouse(2) - Ymouse(1)
                         DrawFocusRect2()
                         KmouseDrag = 2
                     End If
@@ -956,7 +956,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
                         If rang > 0 Then
                             ' EyeAngle is the eye's elevation above the model in degrees, from eye
                             ' height over viewing distance.
-                            EyeAngle = CType(Atan(Eyeh / Rlenmodel) * 180 / CSng(PI), Single)
+                            EyeAngle = Atan(Eyeh / Rlenmodel) * 180 / CSng(PI)
                             ' The angle camp is applied about the line of sight. The model is
                             ' tilted by 90 - EyeAngle, turned about Z, then tilted back by
                             ' EyeAngle - 90, and the two TmatMulti calls combine these in that
