@@ -36,7 +36,7 @@ Public Class FlowTh3DPos2
         i1 = 0
         ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
         ' and 100 after the last.
-        fp2 = CSng(k2 - k1 + 1)
+        fp2 = k2 - k1 + 1
         For n = k1 To k2
             For fd = 1 To MFlow
                 Do
