@@ -251,14 +251,13 @@ TagD:           bufd = fin.ReadLine.Split(",")
                 Next kp
             End If
 
-            buf = "X座標 " + Str(AxisMin(1)) + "～" + Str(AxisMax(1)) : Dim st As String = buf
-            buf = st + "    Y座標 " + Str(AxisMin(2)) + "～" + Str(AxisMax(2)) : st = buf
-            buf = st + "    Z座標 " + Str(AxisMin(3)) + "～" + Str(AxisMax(3)) : st = buf
-            Label12.Text = st
+            buf = "X座標 " + Str(AxisMin(1)) + "～" + Str(AxisMax(1))
+            buf = buf + "    Y座標 " + Str(AxisMin(2)) + "～" + Str(AxisMax(2))
+            buf = buf + "    Z座標 " + Str(AxisMin(3)) + "～" + Str(AxisMax(3))
+            Label12.Text = buf
 
             DispScale(KE1, KE2, deltamax, DispRatio, dispmag)
-            buf = "速度ベクトル図    作画範囲の最大速度＝" + Str(deltamax)
-            LabBuf = buf
+            LabBuf = "速度ベクトル図    作画範囲の最大速度＝" + Str(deltamax)
             Label1.Text = Title + Cr + LabBuf + Space(7) + LabBuf2
             ' DispmagStd is set by the first full draw only, so later enlargements of a subset
             ' keep the whole model's arrow scale. Load clears it to zero.
@@ -1077,8 +1076,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         gr.DrawString(Title, f12, b, 20, 20)
         gr.DrawString(LabBuf, f10, b, 20, 40)
         If Mstat > 0 Then
-            buf = LabBuf2
-            gr.DrawString(buf, f10, b, 20, 60)
+            gr.DrawString(LabBuf2, f10, b, 20, 60)
         End If
 
         buf = "    視点とモデルの距離倍率＝"
