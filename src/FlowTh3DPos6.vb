@@ -440,7 +440,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
     End Sub
     Protected Overridable Sub MousePointDisp(ByRef gr As Graphics)
         Dim buf As String
-        Dim k, l, nlen, nelen, k3, mp As Integer
+        Dim l, nlen, nelen, k3, mp As Integer
         Dim dxx, dyy, vel, xmc, ymc, xc, yc As Single
         Dim pos(3) As Single
         Dim pne As Pen : pne = New Pen(System.Drawing.Color.Purple)
