@@ -226,9 +226,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Dim buf As String
         Dim kp, kp2, k, k1, kelem As Integer
 
-        Dim radxx As Single = gr.DpiX : Dim radyy As Single = gr.DpiY
-        Dim radx, ratly, rlen, rlenm, deltamax, dispmag As Single
-        radx = Xupper - Xlower : ratly = Yupper - Ylower
+        Dim dpix As Single = gr.DpiX : Dim dpiy As Single = gr.DpiY
+        Dim xlen, ylen, rlen, rlenm, deltamax, dispmag As Single
+        xlen = Xupper - Xlower : ylen = Yupper - Ylower
 
         ParamInp()
 
@@ -305,7 +305,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
             AxisCheck2(KE1, KE2, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
 
             ' 座標軸の作画
-            DrawScale(radxx, radyy, radx, ratly, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
+            DrawScale(dpix, dpiy, xlen, ylen, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
 
             ' KindRot 0 rebuilds the face table and the inner-edge check; after a rotation only
             ' elements off screen are reset.
@@ -1047,10 +1047,10 @@ TagD:           bufd = fin.ReadLine.Split(",")
     Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel
         If e.Delta = 0 Then Exit Sub
         Dim kx, kyy As Integer
-        Dim xgps, xsps As Integer
+        Dim xe, ye As Integer
         Dim ratio As Single
 
-        xgps = e.X - Xmove : xsps = e.Y - Ymove
+        xe = e.X - Xmove : ye = e.Y - Ymove
         Dim g As Graphics = PictureBox1.CreateGraphics()
 
         If e.Delta > 0 Then
@@ -1061,7 +1061,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         DrawRatio = ratio * DrawRatio
         ' Zooms about the pointer so the point under it stays fixed: with Xmove 0 and the pointer
         ' at 200, one step in gives Xmove -20. One step in and one out leaves a ratio of 0.99.
-        Xmove = e.X - ratio * xgps : Ymove = e.Y - ratio * xsps
+        Xmove = e.X - ratio * xe : Ymove = e.Y - ratio * ye
         kx = DrawRatio * PicImage.Width : kyy = DrawRatio * PicImage.Height
         g.Clear(Color.White)
         g.DrawImage(PicImage, Xmove, Ymove, kx, kyy)
