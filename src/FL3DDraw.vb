@@ -609,7 +609,7 @@ Public Class FL3DDraw
         Dim Kepoint As Integer
         Dim Xsum, Ysum, xb, yb As Single
         Dim Knum(3), KE0, KS0 As Integer
-        Dim Radius, Circumf As Single
+        Dim Diameter, Radius As Single
         Dim myFont1 As New System.Drawing.Font("ＭＳ ゴシック", KnumSize)
         Dim myFont2 As New System.Drawing.Font("ＭＳ ゴシック", KnumSb, FontStyle.Bold)
 
@@ -678,8 +678,8 @@ Public Class FL3DDraw
                         xb = Xdraw(Kp1) : yb = Ydraw(Kp1)
                         ' The green circle has radius 4 and the red one radius 6, so a node marked
                         ' for both shows two rings.
-                        Circumf = 4.0 : Radius = 2.0 * Circumf
-                        gr.DrawEllipse(System.Drawing.Pens.Green, xb - Circumf, yb - Circumf, Radius, Radius)
+                        Radius = 4.0 : Diameter = 2.0 * Radius
+                        gr.DrawEllipse(System.Drawing.Pens.Green, xb - Radius, yb - Radius, Diameter, Diameter)
                     End If
                 Next
             End If
@@ -688,8 +688,8 @@ Public Class FL3DDraw
                     Kp = KsurfPoint(Kp1)
                     If KpointTB(Kp) > 0 Then
                         xb = Xdraw(Kp1) : yb = Ydraw(Kp1)
-                        Circumf = 6.0 : Radius = 2.0 * Circumf
-                        gr.DrawEllipse(System.Drawing.Pens.Red, xb - Circumf, yb - Circumf, Radius, Radius)
+                        Radius = 6.0 : Diameter = 2.0 * Radius
+                        gr.DrawEllipse(System.Drawing.Pens.Red, xb - Radius, yb - Radius, Diameter, Diameter)
                     End If
                 Next
             End If
