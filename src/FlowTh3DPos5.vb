@@ -55,12 +55,12 @@ Public Class FlowTh3DPos5
     End Sub
 
     Private Sub FlowTh3DPos5_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim str1, str2 As String
+        Dim Line1, Line2 As String
         If KindPost = 0 Then
             ProgressBar1.Visible = False
-            str1 = "出力時間メッシュ数は" & Str(Ntime)
-            str2 = "計算打切り時間は" & Str(TimeMax)
-            Label2.Text = str1 & "      " & str2
+            Line1 = "出力時間メッシュ数は" & Str(Ntime)
+            Line2 = "計算打切り時間は" & Str(TimeMax)
+            Label2.Text = Line1 & "      " & Line2
 
             ' A step of 0 or past Ntime falls back to the last output step.
             If Ktime = 0 Or Ktime > Ntime Then
