@@ -74,17 +74,17 @@ Public Class FlowTh3DPos5
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
         Dim err As Integer
-        Dim strx(1) As String
+        Dim msg As String
         Dim TimeT1 As Single
 
-        strx(0) = ""
+        msg = ""
         'リターン・キーが押された時は、次の処理へ
         If e.KeyChar = ChrW(Keys.Return) Then
             '文字列の数値への変換
             err = 0
             Ktime = Val(TextBox1.Text)
             If Ktime > Ntime Then
-                strx(0) = "指定の計算メッシュ番号がオーバーです！"
+                msg = "指定の計算メッシュ番号がオーバーです！"
                 err = 1
             Else
                 TimeT1 = TimeMax * Ktime / Ntime
@@ -92,7 +92,7 @@ Public Class FlowTh3DPos5
             End If
 
             If err > 0 Then
-                MsgBox(strx(0), MsgBoxStyle.OkOnly, "入力エラー")
+                MsgBox(msg, MsgBoxStyle.OkOnly, "入力エラー")
                 Exit Sub
             End If
 
