@@ -156,8 +156,7 @@ L323:   s = objReader.ReadLine()
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         '---初期ファイル(結果ファイル)を指定する
         FlowTh3DCom.KfileOK = 0
-        Dim fil As String = "すべてのファイル(*.*)|*.*|計算結果ファイル(*."
-        OpenFileDialog1.Filter = fil & "rep)|*.rep"
+        OpenFileDialog1.Filter = "すべてのファイル(*.*)|*.*|計算結果ファイル(*.rep)|*.rep"
         OpenFileDialog1.FilterIndex = 2
         If TextBox2.Text <> "" Then OpenFileDialog1.FileName = TextBox2.Text
         OpenFileDialog1.ShowDialog()
