@@ -5,7 +5,7 @@ Public Class FlowTh3DPos2
         '上位計算機の節点データ処理
         Dim fd, n, k1, k2, i1 As Integer
         Dim cc As String
-        Dim fp2 As Single
+        Dim nblock As Single
 
         Using fp As New StreamReader(fxx)
 
@@ -36,7 +36,7 @@ Public Class FlowTh3DPos2
         i1 = 0
         ' Example: with Ntime 10 and k1 0, eleven blocks are read; the bar shows 9 after the first
         ' and 100 after the last.
-        fp2 = k2 - k1 + 1
+        nblock = k2 - k1 + 1
         For n = k1 To k2
             For fd = 1 To MFlow
                 Do
@@ -48,7 +48,7 @@ Public Class FlowTh3DPos2
                 Call VarDataU(i1, fd, z1, z2, fp)
             Next fd
             'プログレスバーへの出力
-            ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / fp2)
+            ProgressBar1.Value = CInt(100 * (n + 1.0 - k1) / nblock)
             ' The file is read on the UI thread, so this lets the progress bar repaint.
             Application.DoEvents()
         Next n
