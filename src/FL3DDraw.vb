@@ -294,7 +294,7 @@ Public Class FL3DDraw
         Call ParamInp()
         If KnumSize < 1 Then KnumSize = 8
         ' Bold element numbers are about 1.2 times the node and face number size. For example, 8
-        ' gives 10.1.
+        ' gives 10 (10.1 rounded into the Integer).
         KnumSb = KnumSize * 1.2 + 0.5
         If KmouseElem > 0 Then
             KnumDisp = 1
