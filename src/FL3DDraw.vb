@@ -294,7 +294,7 @@ Public Class FL3DDraw
         Call ParamInp()
         If KnumSize < 1 Then KnumSize = 8
         ' Bold element numbers are about 1.2 times the node and face number size. For example, 8
-        ' gives 10.1.
+        ' gives 10 (10.1 rounded into the Integer).
         KnumSb = KnumSize * 1.2 + 0.5
         If KmouseElem > 0 Then
             KnumDisp = 1
@@ -609,7 +609,7 @@ Public Class FL3DDraw
         Dim Kepoint As Integer
         Dim Xsum, Ysum, xb, yb As Single
         Dim Knum(3), KE0, KS0 As Integer
-        Dim Radius, Circumf As Single
+        Dim Diameter, Radius As Single
         Dim myFont1 As New System.Drawing.Font("ＭＳ ゴシック", KnumSize)
         Dim myFont2 As New System.Drawing.Font("ＭＳ ゴシック", KnumSb, FontStyle.Bold)
 
@@ -678,8 +678,8 @@ Public Class FL3DDraw
                         xb = Xdraw(Kp1) : yb = Ydraw(Kp1)
                         ' The green circle has radius 4 and the red one radius 6, so a node marked
                         ' for both shows two rings.
-                        Circumf = 4.0 : Radius = 2.0 * Circumf
-                        gr.DrawEllipse(System.Drawing.Pens.Green, xb - Circumf, yb - Circumf, Radius, Radius)
+                        Radius = 4.0 : Diameter = 2.0 * Radius
+                        gr.DrawEllipse(System.Drawing.Pens.Green, xb - Radius, yb - Radius, Diameter, Diameter)
                     End If
                 Next
             End If
@@ -688,8 +688,8 @@ Public Class FL3DDraw
                     Kp = KsurfPoint(Kp1)
                     If KpointTB(Kp) > 0 Then
                         xb = Xdraw(Kp1) : yb = Ydraw(Kp1)
-                        Circumf = 6.0 : Radius = 2.0 * Circumf
-                        gr.DrawEllipse(System.Drawing.Pens.Red, xb - Circumf, yb - Circumf, Radius, Radius)
+                        Radius = 6.0 : Diameter = 2.0 * Radius
+                        gr.DrawEllipse(System.Drawing.Pens.Red, xb - Radius, yb - Radius, Diameter, Diameter)
                     End If
                 Next
             End If
@@ -961,7 +961,7 @@ Public Class FL3DDraw
                         If kangle > 0 Then
                             ' The eye elevation in degrees is atan(Eyeh / Rlenmodel). With the
                             ' defaults HFactor 2 and DistFactor 3, this is atan(2/3) ≈ 33.7°.
-                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / 3.141593F
+                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / Pai
                             ' The model is tilted by 90 − EyeAngle, rotated about Z by Rdr, then
                             ' tilted back. The net effect is a rotation about the viewing
                             ' direction, not about the model's Z axis.
@@ -1007,8 +1007,7 @@ Public Class FL3DDraw
                     KeyCtrl = 0
                 Else
                     Kii = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
-                    ' 6 is MsgBoxResult.Yes.
-                    If Kii = 6 Then
+                    If Kii = MsgBoxResult.Yes Then
                         Dim Karea() As Integer
                         ReDim Karea(Nelem)
                         ' The visible element flags are backed up so they can be restored if the

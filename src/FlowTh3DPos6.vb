@@ -144,9 +144,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             ' angle along the shaft.
             If dx <> 0 Then
                 If dx > 0 Then
-                    ThetaA = CType(Atan(dy / dx), Single)
+                    ThetaA = Atan(dy / dx)
                 Else
-                    ThetaA = CType(Atan(dy / dx) + CSng(PI), Single)
+                    ThetaA = Atan(dy / dx) + CSng(PI)
                 End If
             Else
                 If dy >= 0 Then
@@ -157,15 +157,15 @@ TagD:           bufd = fin.ReadLine.Split(",")
             End If
             ' Barbs are 0.3 times the shaft length times Carrow, so a 50 px shaft with Carrow 1
             ' gives 15 px barbs. A zero-length shaft gives zero-length barbs.
-            L = CType(CType(Sqrt(dx * dx + dy * dy), Single) * 0.3 * Carrow, Single)
+            L = CType(Sqrt(dx * dx + dy * dy), Single) * 0.3 * Carrow
             For k = 1 To 2
                 If k = 1 Then
                     ThetaB = ThetaA + a
                 Else
                     ThetaB = ThetaA - a
                 End If
-                x3 = CType(x2 + L * Cos(ThetaB), Single)
-                y3 = CType(y2 + L * Sin(ThetaB), Single)
+                x3 = x2 + L * Cos(ThetaB)
+                y3 = y2 + L * Sin(ThetaB)
                 gr.DrawLine(pns, x2, y2, x3, y3)
             Next k
 
@@ -201,14 +201,14 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Next ke
 
         If deltamax > 0 Then
-            deltamax = CType(Sqrt(deltamax), Single)
+            deltamax = Sqrt(deltamax)
             deltam = 0
             For kk = 1 To 3
                 deltam = deltam + (AxisMax(kk) - AxisMin(kk)) ^ 2
             Next kk
-            deltam = CType(Sqrt(deltam), Single)
+            deltam = Sqrt(deltam)
 
-            dispmag = CType(dratio / (deltamax / deltam), Single)
+            dispmag = dratio / (deltamax / deltam)
 
         Else
             ' With all speeds zero there is nothing to divide by, so the factor falls back to 1.
@@ -226,9 +226,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Dim buf As String
         Dim kp, kp2, k, k1, kelem As Integer
 
-        Dim radxx As Single = gr.DpiX : Dim radyy As Single = gr.DpiY
-        Dim radx, ratly, rlen, rlenm, deltamax, dispmag As Single
-        radx = Xupper - Xlower : ratly = Yupper - Ylower
+        Dim dpix As Single = gr.DpiX : Dim dpiy As Single = gr.DpiY
+        Dim xlen, ylen, rlen, rlenm, deltamax, dispmag As Single
+        xlen = Xupper - Xlower : ylen = Yupper - Ylower
 
         ParamInp()
 
@@ -251,14 +251,13 @@ TagD:           bufd = fin.ReadLine.Split(",")
                 Next kp
             End If
 
-            buf = "X座標 " + Str(AxisMin(1)) + "～" + Str(AxisMax(1)) : Dim st As String = buf
-            buf = st + "    Y座標 " + Str(AxisMin(2)) + "～" + Str(AxisMax(2)) : st = buf
-            buf = st + "    Z座標 " + Str(AxisMin(3)) + "～" + Str(AxisMax(3)) : st = buf
-            Label12.Text = st
+            buf = "X座標 " + Str(AxisMin(1)) + "～" + Str(AxisMax(1))
+            buf = buf + "    Y座標 " + Str(AxisMin(2)) + "～" + Str(AxisMax(2))
+            buf = buf + "    Z座標 " + Str(AxisMin(3)) + "～" + Str(AxisMax(3))
+            Label12.Text = buf
 
             DispScale(KE1, KE2, deltamax, DispRatio, dispmag)
-            buf = "速度ベクトル図    作画範囲の最大速度＝" + Str(deltamax)
-            LabBuf = buf
+            LabBuf = "速度ベクトル図    作画範囲の最大速度＝" + Str(deltamax)
             Label1.Text = Title + Cr + LabBuf + Space(7) + LabBuf2
             ' DispmagStd is set by the first full draw only, so later enlargements of a subset
             ' keep the whole model's arrow scale. Load clears it to zero.
@@ -306,7 +305,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
             AxisCheck2(KE1, KE2, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
 
             ' 座標軸の作画
-            DrawScale(radxx, radyy, radx, ratly, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
+            DrawScale(dpix, dpiy, xlen, ylen, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
 
             ' KindRot 0 rebuilds the face table and the inner-edge check; after a rotation only
             ' elements off screen are reset.
@@ -385,14 +384,14 @@ TagD:           bufd = fin.ReadLine.Split(",")
         Dim p1, p2 As New Point
         ' Rectangle の各パラメータの設定
         If Xmouse(1) <= Xmouse(2) Then
-            p1.X = CType(Xmouse(1), Integer) : p2.X = CType(Xmouse(2), Integer)
+            p1.X = Xmouse(1) : p2.X = Xmouse(2)
         Else
-            p1.X = CType(Xmouse(2), Integer) : p2.X = CType(Xmouse(1), Integer)
+            p1.X = Xmouse(2) : p2.X = Xmouse(1)
         End If
         If Ymouse(1) <= Ymouse(2) Then
-            p1.Y = CType(Ymouse(1), Integer) : p2.Y = CType(Ymouse(2), Integer)
+            p1.Y = Ymouse(1) : p2.Y = Ymouse(2)
         Else
-            p1.Y = CType(Ymouse(2), Integer) : p2.Y = CType(Ymouse(1), Integer)
+            p1.Y = Ymouse(2) : p2.Y = Ymouse(1)
         End If
 
         ' 座標系の変換( クライアント → スクリーン )
@@ -441,7 +440,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
     End Sub
     Protected Overridable Sub MousePointDisp(ByRef gr As Graphics)
         Dim buf As String
-        Dim k, l, nlen, nelen, k3, mp As Integer
+        Dim l, nlen, nelen, k3, mp As Integer
         Dim dxx, dyy, vel, xmc, ymc, xc, yc As Single
         Dim pos(3) As Single
         Dim pne As Pen : pne = New Pen(System.Drawing.Color.Purple)
@@ -487,7 +486,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
             If Yupper < dyy + 50 Then dyy = ymc - radius - 54
         End If
 
-        vel = CType(Sqrt(pos(1) ^ 2 + pos(2) ^ 2 + pos(3) ^ 2), Single)
+        vel = Sqrt(pos(1) ^ 2 + pos(2) ^ 2 + pos(3) ^ 2)
         buf = "全速" + Str(vel) + vbCrLf
 
         buf = buf + "Ｕ " + Str(pos(1)) + vbCrLf
@@ -623,9 +622,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             xstore(3) = DispFactor
         End If
 
-        DistFactor = CType(Val(TextBox1.Text), Single)
-        HFactor = CType(Val(TextBox2.Text), Single)
-        LineWidth = CType(Val(TextBox3.Text), Integer)
+        DistFactor = Val(TextBox1.Text)
+        HFactor = Val(TextBox2.Text)
+        LineWidth = Val(TextBox3.Text)
         ' Line width is kept in 1 to 3; Val gives 0 for non-numeric text, which becomes 1.
         If LineWidth < 1 Then
             LineWidth = 1
@@ -633,9 +632,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
             LineWidth = 3
         End If
         Dim k As Integer = KdispFlow
-        KdispFlow = CType(Val(TextBox4.Text), Integer)
-        DispFactor = CType(Val(TextBox5.Text), Single)
-        Carrow = CType(Val(TextBox6.Text), Single)
+        KdispFlow = Val(TextBox4.Text)
+        DispFactor = Val(TextBox5.Text)
+        Carrow = Val(TextBox6.Text)
 
         If k <> KdispFlow Then  '流路表示
             KE1 = 1 : KE2 = Nelem
@@ -868,9 +867,9 @@ TagD:           bufd = fin.ReadLine.Split(",")
                         If Ymouse(1) > Ymouse(2) Then
                             kx = Ymouse(1) : Ymouse(1) = Ymouse(2) : Ymouse(2) = kx
                         End If
-                        XYfocus.X = CType(Xmouse(1), Integer) : XYfocus.Y = CType(Ymouse(1), Integer)
-                        XYfocus.Width = CType(Xmouse(2) - Xmouse(1), Integer)
-                        XYfocus.Height = CType(Ymouse(2) - Ymouse(1), Integer)
+                        XYfocus.X = Xmouse(1) : XYfocus.Y = Ymouse(1)
+                        XYfocus.Width = Xmouse(2) - Xmouse(1)
+                        XYfocus.Height = Ymouse(2) - Ymouse(1)
                         DrawFocusRect2()
                         KmouseDrag = 2
                     End If
@@ -956,7 +955,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
                         If rang > 0 Then
                             ' EyeAngle is the eye's elevation above the model in degrees, from eye
                             ' height over viewing distance.
-                            EyeAngle = CType(Atan(Eyeh / Rlenmodel) * 180 / CSng(PI), Single)
+                            EyeAngle = Atan(Eyeh / Rlenmodel) * 180 / CSng(PI)
                             ' The angle camp is applied about the line of sight. The model is
                             ' tilted by 90 - EyeAngle, turned about Z, then tilted back by
                             ' EyeAngle - 90, and the two TmatMulti calls combine these in that
@@ -996,8 +995,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
                 If e.Button = MouseButtons.Left Then
                     kx = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
 
-                    ' 6 is MsgBoxResult.Yes.
-                    If kx = 6 Then
+                    If kx = MsgBoxResult.Yes Then
                         ' 元の画面座標系に戻し
                         Xmouse(1) = (x1 - Xmove) / DrawRatio : Ymouse(1) = (y1 - Ymove) / DrawRatio
                         Xmouse(2) = (x2 - Xmove) / DrawRatio : Ymouse(2) = (y2 - Ymove) / DrawRatio
@@ -1049,10 +1047,10 @@ TagD:           bufd = fin.ReadLine.Split(",")
     Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel
         If e.Delta = 0 Then Exit Sub
         Dim kx, kyy As Integer
-        Dim xgps, xsps As Integer
+        Dim xe, ye As Integer
         Dim ratio As Single
 
-        xgps = e.X - Xmove : xsps = e.Y - Ymove
+        xe = e.X - Xmove : ye = e.Y - Ymove
         Dim g As Graphics = PictureBox1.CreateGraphics()
 
         If e.Delta > 0 Then
@@ -1063,7 +1061,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         DrawRatio = ratio * DrawRatio
         ' Zooms about the pointer so the point under it stays fixed: with Xmove 0 and the pointer
         ' at 200, one step in gives Xmove -20. One step in and one out leaves a ratio of 0.99.
-        Xmove = e.X - ratio * xgps : Ymove = e.Y - ratio * xsps
+        Xmove = e.X - ratio * xe : Ymove = e.Y - ratio * ye
         kx = DrawRatio * PicImage.Width : kyy = DrawRatio * PicImage.Height
         g.Clear(Color.White)
         g.DrawImage(PicImage, Xmove, Ymove, kx, kyy)
@@ -1078,8 +1076,7 @@ TagD:           bufd = fin.ReadLine.Split(",")
         gr.DrawString(Title, f12, b, 20, 20)
         gr.DrawString(LabBuf, f10, b, 20, 40)
         If Mstat > 0 Then
-            buf = LabBuf2
-            gr.DrawString(buf, f10, b, 20, 60)
+            gr.DrawString(LabBuf2, f10, b, 20, 60)
         End If
 
         buf = "    視点とモデルの距離倍率＝"
