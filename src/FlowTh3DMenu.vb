@@ -117,8 +117,8 @@ Public Class FlowTh3DMenu
         ' KindPost picks the post-processing view that FL3DPost opens: 0 vector, 1 flow contour, 2
         ' isotherm, 3 isotherm slide show.
         KindPost = 0
-        Dim FL3DPsot As New FL3DPost
-        FL3DPsot.Show()
+        Dim FL3DPost As New FL3DPost
+        FL3DPost.Show()
     End Sub
 
     Private Sub menuContour_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuContour.Click
@@ -126,24 +126,24 @@ Public Class FlowTh3DMenu
         DataStoreCheck(iedit)
         If iedit = 7 Then Exit Sub ' データ非保存で中断
         KindPost = 1
-        Dim FL3DPsot As New FL3DPost
-        FL3DPsot.Show()
+        Dim FL3DPost As New FL3DPost
+        FL3DPost.Show()
     End Sub
     Private Sub MenuVSlide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuVSlide.Click
         Dim iedit As Integer
         DataStoreCheck(iedit)
         If iedit = 7 Then Exit Sub ' データ非保存で中断
         KindPost = 2
-        Dim FL3DPsot As New FL3DPost
-        FL3DPsot.Show()
+        Dim FL3DPost As New FL3DPost
+        FL3DPost.Show()
     End Sub
     Private Sub MenuContSlide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuContSlide.Click
         Dim iedit As Integer
         DataStoreCheck(iedit)
         If iedit = 7 Then Exit Sub ' データ非保存で中断
         KindPost = 3
-        Dim FL3DPsot As New FL3DPost
-        FL3DPsot.Show()
+        Dim FL3DPost As New FL3DPost
+        FL3DPost.Show()
     End Sub
 
     Private Sub menuEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuEnd.Click
