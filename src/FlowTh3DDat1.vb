@@ -12,18 +12,17 @@ Public Class FlowTh3DDat1
     Dim InitTb As Integer
 
     ''' <summary>
-    ''' Grows KsurfAmb, Alpha and TempAmb to Namb rows and keeps rows 1 to NambB. NambB and Nambb
-    ''' are the same variable, since Visual Basic names ignore case. ReDim without Preserve clears
-    ''' the arrays, so rows are copied out to locals first and back afterwards.
+    ''' Grows KsurfAmb, Alpha and TempAmb to Namb rows and keeps rows 1 to Nambb. ReDim without
+    ''' Preserve clears the arrays, so rows are copied out to locals first and back afterwards.
     ''' </summary>
     Private Sub ADatSet()
         Dim i As Integer
         Dim j As Integer
-        Dim KsurfAmbb(NambB, 2) As Integer
-        Dim Alphab(NambB) As Single
-        Dim TempAmbb(NambB) As Single
+        Dim KsurfAmbb(Nambb, 2) As Integer
+        Dim Alphab(Nambb) As Single
+        Dim TempAmbb(Nambb) As Single
 
-        For i = 1 To NambB
+        For i = 1 To Nambb
             For j = 1 To 2
                 KsurfAmbb(i, j) = KsurfAmb(i, j)
             Next j
@@ -36,7 +35,7 @@ Public Class FlowTh3DDat1
         ReDim Alpha(Namb)
         ReDim TempAmb(Namb)
 
-        For i = 1 To NambB
+        For i = 1 To Nambb
             For j = 1 To 2
                 KsurfAmb(i, j) = KsurfAmbb(i, j)
             Next j
