@@ -575,8 +575,8 @@ Public Class FlowTh3DDat1
         'データの変更を行い、次の画面で変更された内容を表示して確認する
         SpecSet()
 
-        Dim FlowTh3DDat2Dlg As New FlowTh3DDat1a
-        FlowTh3DDat2Dlg.Show()
+        Dim FlowTh3DDat1aDlg As New FlowTh3DDat1a
+        FlowTh3DDat1aDlg.Show()
         Me.Close()
 
     End Sub
