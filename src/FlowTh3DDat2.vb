@@ -282,12 +282,12 @@ Public Class FlowTh3DDat2
             'データ再設定
             Dim NboundDat(FlowTh3DCom.NboundP) As Integer
             Dim IXData(FlowTh3DCom.NboundP, FlowTh3DCom.Ndim) As Integer
-            Dim JFixData(FlowTh3DCom.NboundP, FlowTh3DCom.Ndim) As Single
+            Dim VFixData(FlowTh3DCom.NboundP, FlowTh3DCom.Ndim) As Single
             For ii = 1 To FlowTh3DCom.NboundP
                 NboundDat(ii) = FlowTh3DCom.NrestP(ii)
                 For kk As Integer = 1 To FlowTh3DCom.Ndim
                     IXData(ii, kk) = FlowTh3DCom.JfixP(ii, kk)
-                    JFixData(ii, kk) = FlowTh3DCom.VfixP(ii, kk)
+                    VFixData(ii, kk) = FlowTh3DCom.VfixP(ii, kk)
                 Next kk
             Next ii
 
@@ -302,7 +302,7 @@ Public Class FlowTh3DDat2
                     FlowTh3DCom.NrestP(iliv) = NboundDat(ii)
                     For kk As Integer = 1 To FlowTh3DCom.Ndim
                         FlowTh3DCom.JfixP(iliv, kk) = IXData(ii, kk)
-                        FlowTh3DCom.VfixP(iliv, kk) = JFixData(ii, kk)
+                        FlowTh3DCom.VfixP(iliv, kk) = VFixData(ii, kk)
                     Next kk
                 End If
             Next ii
@@ -405,14 +405,14 @@ Public Class FlowTh3DDat2
             'データ再設定
             Dim KsurfDat(FlowTh3DCom.NboundS, 2) As Integer
             Dim IXData(FlowTh3DCom.NboundS, FlowTh3DCom.Ndim) As Integer
-            Dim JFixData(FlowTh3DCom.NboundS, FlowTh3DCom.Ndim) As Single
+            Dim VFixData(FlowTh3DCom.NboundS, FlowTh3DCom.Ndim) As Single
             For ii = 1 To FlowTh3DCom.NboundS
                 For kk = 1 To 2
                     KsurfDat(ii, kk) = FlowTh3DCom.KsurfRest(ii, kk)
                 Next kk
                 For kk = 1 To FlowTh3DCom.Ndim
                     IXData(ii, kk) = FlowTh3DCom.JfixS(ii, kk)
-                    JFixData(ii, kk) = FlowTh3DCom.VfixS(ii, kk)
+                    VFixData(ii, kk) = FlowTh3DCom.VfixS(ii, kk)
                 Next kk
             Next ii
 
@@ -429,7 +429,7 @@ Public Class FlowTh3DDat2
                     Next kk
                     For kk = 1 To FlowTh3DCom.Ndim
                         FlowTh3DCom.JfixS(iliv, kk) = IXData(ii, kk)
-                        FlowTh3DCom.VfixS(iliv, kk) = JFixData(ii, kk)
+                        FlowTh3DCom.VfixS(iliv, kk) = VFixData(ii, kk)
                     Next kk
                 End If
             Next ii
