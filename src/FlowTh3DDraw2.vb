@@ -878,8 +878,7 @@ Public Class FlowTh3DDraw2
         kcount = 0
         For k = 1 To NboundS
             If KsurfRest(k, 1) >= 0 Then
-                ' ++1 parses as two unary plus signs, so this line adds 1.
-                kcount = kcount ++1
+                kcount = kcount + 1
             End If
         Next
 
@@ -2192,8 +2191,7 @@ Public Class FlowTh3DDraw2
         kcount = 0
         For k = 1 To NBtempS
             If KsurfTrest(k, 1) >= 0 Then
-                ' + +1 adds 1, because the second plus is unary.
-                kcount = kcount + +1
+                kcount = kcount + 1
             End If
         Next
 
