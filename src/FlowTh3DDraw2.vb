@@ -511,11 +511,10 @@ Public Class FlowTh3DDraw2
             Next
         End If
 
-        Dim Nelem As Integer
-        ' This local Nelem holds the node number typed in the add row, not an element count.
-        Nelem = Val(Dtx.Rows(Ndata).Item(1))    ' 節点拘束追加要素
+        Dim kpoint As Integer
+        kpoint = Val(Dtx.Rows(Ndata).Item(1))    ' 節点拘束追加要素
 
-        If Nelem > 0 Then
+        If kpoint > 0 Then
             Dim Nnew As Integer
             Dim NrestX() As Integer                     '仮設定用
             ReDim NrestX(NboundP)                       '仮設定用メモリ（節点拘束）
@@ -544,7 +543,7 @@ Public Class FlowTh3DDraw2
                 Next
             Next
             ' 新たに設定
-            NrestP(Nnew) = Nelem
+            NrestP(Nnew) = kpoint
             For j = 1 To Ndim
                 j2 = 2 * j
                 JfixP(Nnew, j) = Val(Dtx.Rows(Ndata).Item(j2))
@@ -829,10 +828,10 @@ Public Class FlowTh3DDraw2
             Next
         End If
 
-        Dim Nelem As Integer
-        Nelem = Val(Dtx.Rows(Ndata).Item(1))    ' 面拘束追加要素
+        Dim kelem1 As Integer
+        kelem1 = Val(Dtx.Rows(Ndata).Item(1))    ' 面拘束追加要素
 
-        If Nelem > 0 Then
+        If kelem1 > 0 Then
             Dim Nnew As Integer
             Dim KsurfRestX(,) As Integer    ' 仮設定用
             ReDim KsurfRestX(NboundS, 2)    ' 仮設定用メモリ（面拘束）
@@ -862,7 +861,7 @@ Public Class FlowTh3DDraw2
                 Next
             Next
             ' 新たに設定
-            KsurfRest(Nnew, 1) = Nelem
+            KsurfRest(Nnew, 1) = kelem1
             KsurfRest(Nnew, 2) = Val(Dtx.Rows(Ndata).Item(2))
             For j = 1 To Ndim
                 j2 = 2 * j + 1
@@ -1911,8 +1910,8 @@ Public Class FlowTh3DDraw2
         DataGrid1.DataSource = Dtx ' データの設定
     End Sub
     ''' <summary>
-    ''' In this routine, Nelem is the node number typed in the add row. A negative node number in
-    ''' any row removes that record.
+    ''' A positive node number typed in the add row (kpoint) appends a record. A negative node
+    ''' number in any row removes that record.
     ''' </summary>
     Private Sub TDatStore()     ' 節点固定の処理
         Dim kset, k, kelem As Integer
@@ -1926,10 +1925,10 @@ Public Class FlowTh3DDraw2
             Next
         End If
 
-        Dim Nelem As Integer
-        Nelem = Val(Dtx.Rows(Ndata).Item(1))    ' 温度固定追加要素
+        Dim kpoint As Integer
+        kpoint = Val(Dtx.Rows(Ndata).Item(1))    ' 温度固定追加要素
 
-        If Nelem > 0 Then
+        If kpoint > 0 Then
             Dim Nnew As Integer
             Dim Ntemp() As Integer                      ' データ退避用
             ReDim Ntemp(NBtempP)                       ' データ退避用
@@ -1949,7 +1948,7 @@ Public Class FlowTh3DDraw2
                 TempFixP(k) = Tmp(k)
             Next
             ' 新たに設定
-            NTrestP(Nnew) = Nelem
+            NTrestP(Nnew) = kpoint
             TempFixP(Nnew) = Val(Dtx.Rows(Ndata).Item(2))   ' 温度
             NBtempP = Nnew
             NBtempPb = Nnew
@@ -2155,10 +2154,10 @@ Public Class FlowTh3DDraw2
                 TempFixS(kset) = Val(Dtx.Rows(k).Item(3))   ' 温度
             Next
         End If
-        Dim Nelem As Integer
-        Nelem = Val(Dtx.Rows(Ndata).Item(1))    ' 面温度固定追加要素
+        Dim kelem1 As Integer
+        kelem1 = Val(Dtx.Rows(Ndata).Item(1))    ' 面温度固定追加要素
 
-        If Nelem > 0 Then
+        If kelem1 > 0 Then
             Dim Nnew As Integer
             Dim KsurfRestX(,) As Integer    ' 仮設定用
             ReDim KsurfRestX(NBtempS, 2)    ' 仮設定用メモリ（温度固定）
@@ -2180,7 +2179,7 @@ Public Class FlowTh3DDraw2
             Next
 
             ' 新たに設定
-            KsurfTrest(Nnew, 1) = Nelem
+            KsurfTrest(Nnew, 1) = kelem1
             KsurfTrest(Nnew, 2) = Val(Dtx.Rows(Ndata).Item(2))  ' 面番号
             TempFixS(Nnew) = Val(Dtx.Rows(Ndata).Item(3))   ' 温度
             NBtempS = Nnew
