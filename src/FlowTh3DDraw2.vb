@@ -176,8 +176,6 @@ Public Class FlowTh3DDraw2
                 For j = 1 To 2
                     KsurfAmb(i, j) = KJset(i, j)
                 Next
-                Alpha(i) = AlphaX(i)
-                TempAmb(i) = TempAmbX(i)    ' 外部温度
                 ' 従来格納分の壁面境界の設定
                 Alpha(i) = AlphaX(i)
                 TempAmb(i) = TempAmbX(i)    ' 外部温度
