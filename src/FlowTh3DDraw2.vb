@@ -976,9 +976,9 @@ Public Class FlowTh3DDraw2
             Nmax = NboundS
             Nnew = Nmax
             For i = 1 To Nelem
-                ' ib runs to 6, the same bound as kmax in the counting pass. The two must agree or
-                ' the fill would overrun Nmax.
-                For ib = 1 To 6
+                ' ib runs to kmax, as in the counting pass. The two must agree or the fill would
+                ' overrun Nmax.
+                For ib = 1 To kmax
                     If KAppSide(i, ib) > 0 Then
                         Nnew = Nnew + 1
                         KsurfRest(Nnew, 1) = i
