@@ -49,7 +49,7 @@ Public Class FL3DPostTests
 
     <Fact>
     Public Sub SteadyVectorsOpenPos6OnTheResultsModel()
-        Dim fy = SampleResult(WorkDir(), 0)
+        SampleResult(WorkDir(), 0)
         Forget()
         Post(0, Nothing)
         Dim p6 = Opened(Of FlowTh3DPos6)()
