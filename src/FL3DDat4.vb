@@ -166,7 +166,7 @@ L323:   s = objReader.ReadLine()
         End If
     End Sub
 
-    Private Sub FlowTh3DDat4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FL3DDat4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Label5.Visible = False
         Dim Fm, Fxx As String
         Fm = FlowTh3DCom.Fm

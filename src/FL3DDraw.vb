@@ -1100,7 +1100,7 @@ Public Class FL3DDraw
     Private Sub RadioButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.Click
         KwallDisp = 1
     End Sub
-    Private Sub FlowTh3DDraw_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub FL3DDraw_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Activation redraws only when one of these flags is set, so simply returning to the
         ' window does not redraw.
         If KE3DCut(1) <> 0 Then
@@ -1126,16 +1126,16 @@ Public Class FL3DDraw
             KeyCtrl = 1
         End If
     End Sub
-    Private Sub FlowTh3DDraw_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub FL3DDraw_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         If e.KeyChar = Chr(Keys.Escape) And KmouseElem > 0 Then
             KmouseElem = 0
             Call ReDrawExe()
         End If
     End Sub
-    Private Sub FlowTh3DDraw_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub FL3DDraw_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         KeyShift = 0 : KeyCtrl = 0
     End Sub
-    Private Sub FlowTh3DDraw_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FL3DDraw_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ReDim Xmouse(2) : ReDim Ymouse(2)
         ReDim KAppPoint(Npoint)
         ReDim KAppSide(Nelem, 6)
@@ -1174,7 +1174,7 @@ Public Class FL3DDraw
         Call InitDrawExe()
     End Sub
 
-    Private Sub FlowTh3DDraw_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
+    Private Sub FL3DDraw_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
         Dim gr As System.Drawing.Graphics
         ' Resizes before the first draw are ignored.
         If InitFlag > 0 Then
