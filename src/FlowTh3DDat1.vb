@@ -613,7 +613,7 @@ Public Class FlowTh3DDat1
     ''' The title, node and element boxes are filled here and not in DispSet. The snapshot must be
     ''' taken on load, because SpecSet compares against it and copies that many rows.
     ''' </summary>
-    Private Sub FL3DDat1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FlowTh3DDat1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         TextBox1.Text = Title
         TextBox2.Text = LTrim(Str(Npoint))

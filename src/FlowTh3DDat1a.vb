@@ -199,7 +199,7 @@ Public Class FlowTh3DDat1a
 
     End Sub
 
-    Private Sub FlowThL2DDat1a_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FlowTh3DDat1a_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' A cleared cell is kept as "" (Val reads 0), not as a database null, and there is one
         ' row per material, so the grid deletes no rows.
         DataGrid1.DefaultCellStyle.DataSourceNullValue = ""

@@ -238,7 +238,7 @@ Public Class FlowTh3DMenu
         If KnewUFileA > 0 Then UFileAtreat()
     End Sub
 
-    Private Sub MenuVolume_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuVolume.Click
+    Private Sub MenuVolume_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuVolume.Click
         Dim iedit As Integer
         DataStoreCheck(iedit)
         If iedit = 7 Then Exit Sub ' データ非保存で中断
