@@ -23,7 +23,7 @@ Public Class FlowTh3DDraw2
     ''' column name, so column order must match between each Disp and Store pair.
     ''' </summary>
     Private Dtx As New DataTable   ' データ格納用
-    '-------------------------　熱放射境界設定用　-------------------------
+    '-------------------------　各種境界設定用　-------------------------
     '   Ndata   : デ－タの数
     '   Kdset(k): データベースのセット番号
     '   Dtx     : データセット用
@@ -1655,7 +1655,7 @@ Public Class FlowTh3DDraw2
         End If
 
         Dim kelem1 As Integer
-        kelem1 = Val(Dtx.Rows(Ndata).Item(1))    ' 熱伝達境界追加要素
+        kelem1 = Val(Dtx.Rows(Ndata).Item(1))    ' 熱放射境界追加要素
 
         If kelem1 > 0 Then
             Dim KsurfRadX(,) As Integer    ' 仮設定用
