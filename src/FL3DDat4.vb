@@ -98,7 +98,7 @@ L323:   s = objReader.ReadLine()
         Catch
             msg = msg & "結果データファイルが開けません！"
             MsgBox(msg, MsgBoxStyle.OkOnly, "オープンエラー")
-                Return
+            Return
         End Try
 
         ' ReDim only on first use. Later calls reuse the existing arrays, which must already span
