@@ -384,7 +384,6 @@ Partial Module FlowTh3DCom
         Else
         End If
 
-        objReader.Close()
         End Using
 
     End Sub

@@ -611,7 +611,6 @@ Partial Module FlowTh3DCom
         Else
             Mstat = 0
         End If
-        sr.Close()
         End Using
     End Sub
 
